@@ -1,0 +1,34 @@
+using System;
+
+namespace ObroVik.Extensions {
+
+  internal class OBDELIXMessageHook {
+    protected WindowsAPI.HookProc CallbackDelegate = null;
+    protected IntPtr HookHandle = IntPtr.Zero;
+
+    public OBDELIXMessageHook() {
+      this.CallbackDelegate = new WindowsAPI.HookProc(this.CallbackFunction);
+      this.HookHandle = WindowsAPI.SetWindowsHookEx(WindowsAPI.HookType.WH_CALLWNDPROC,
+        this.CallbackDelegate, IntPtr.Zero, (int)WindowsAPI.GetCurrentThreadId());
+    }
+
+    public OBDELIXMessageHook(IntPtr HandleWindowOfThread) {
+      uint processIDHandle;
+      int threadHandle = (int)WindowsAPI.GetWindowThreadProcessId(HandleWindowOfThread, out processIDHandle);
+      this.CallbackDelegate = new WindowsAPI.HookProc(this.CallbackFunction);
+      this.HookHandle = WindowsAPI.SetWindowsHookEx(WindowsAPI.HookType.WH_CALLWNDPROC,
+        this.CallbackDelegate, IntPtr.Zero, threadHandle);
+    }
+
+    public virtual void Dispose() {
+      if (this.HookHandle != IntPtr.Zero) {
+        WindowsAPI.UnhookWindowsHookEx(this.HookHandle);
+      }
+    }
+
+    protected virtual int CallbackFunction(int code, IntPtr wParam, IntPtr lParam) {
+      return WindowsAPI.CallNextHookEx(this.HookHandle, code, wParam, lParam);
+    }
+  }
+
+}

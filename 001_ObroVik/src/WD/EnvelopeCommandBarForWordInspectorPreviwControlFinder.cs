@@ -1,0 +1,41 @@
+using System;
+
+using ObroVik.Extensions;
+
+namespace ObroVik.WD
+{
+  internal class EnvelopeCommandBarForWordInspectorPreviwControlFinder : FindWindowObject
+  {
+    public EnvelopeCommandBarForWordInspectorPreviwControlFinder(OBDELIXHostVersion hostVersion)
+      : base(hostVersion)
+    {
+    }
+
+    protected override IntPtr FindIn2000(IntPtr HostHandle, FindWindowCondition condition)
+    {
+      return IntPtr.Zero;
+    }
+
+    protected override IntPtr FindIn2002(IntPtr HostHandle, FindWindowCondition condition)
+    {
+      IntPtr res = FindChildWindowV(HostHandle, "Envelope", "MsoCommandBar", string.Empty, true, MustVisible(condition));
+      return res;
+    }
+
+    protected override IntPtr FindIn2003(IntPtr HostHandle, FindWindowCondition condition)
+    {
+      IntPtr res = FindChildWindowV(HostHandle, "Envelope", "MsoCommandBar", string.Empty, true, MustVisible(condition));
+      return res;
+    }
+
+    protected override IntPtr FindIn2007(IntPtr HostHandle, FindWindowCondition condition)
+    {
+      return IntPtr.Zero;
+    }
+
+    protected override IntPtr FindIn2010(IntPtr HostHandle, FindWindowCondition condition)
+    {
+      return IntPtr.Zero;
+    }
+  }
+}
