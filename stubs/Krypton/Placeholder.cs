@@ -1,0 +1,1 @@
+// Replacement for Krypton: placeholder
