@@ -7,16 +7,6 @@ using System.ComponentModel;
 using System.Runtime.InteropServices;
 namespace ObroVik.Extensions
 {
-	internal struct ObdelixSplitterDepth
-	{
-		internal int Collapsed;
-		internal int Normal;
-		internal ObdelixSplitterDepth(int _Collapsed, int _Normal)
-		{
-			Collapsed = _Collapsed;
-			Normal = _Normal;
-		}
-	}
 	internal class ObdelixContainerPane : ObdelixTheme
 	{
 		private const int MaxDelayBeforeDrag = 5;

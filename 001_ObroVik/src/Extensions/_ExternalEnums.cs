@@ -38,7 +38,6 @@ namespace ObroVik.Extensions
     #endregion
 
     #region Types
-    internal delegate void ObdelixOEShowWindowHandler(ObdelixItemType Item, IntPtr Handle, bool Visible);
     internal delegate int IntAddCTPProc(object CTPFactory, object CTPParentWindow, IntPtr PCTPParam);
     internal delegate int IntDeleteCTPProc(int position, object CTPParentWindow);
 	internal delegate int AppWindowMessageHandler(int uMsg, IntPtr wParam, IntPtr lParam);

@@ -239,7 +239,8 @@ namespace ObroVik.Extensions
     {
         toNone = 0x0000,
         toShowBorder = 0x2000,
-        toDraw2007 = 0x4000
+        toDraw2007 = 0x4000,
+        toNoPictureFrame = 0x8000
     }
 
 	internal enum ObdelixTaskPanePreset

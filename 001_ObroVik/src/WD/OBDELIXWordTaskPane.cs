@@ -503,12 +503,12 @@ namespace ObroVik.WD
 				{
 					case 9:
 					case 10:
-						fTheme.DrawFrameAPI(this.ObdelixHandle, this.BorderSize, DrawMode.drwSimple, 0x2, this.BorderSides);
+						fTheme.DrawFrameAPI(this.ObdelixHandle, this.BorderSize, Extensions.DrawMode.drwSimple, 0x2, this.BorderSides);
 						break;
 					case 11:
 					case 12:
 					case 14:
-						fTheme.DrawFrameAPI(this.ObdelixHandle, this.BorderSize, DrawMode.drwThemed, 0x4, this.BorderSides);
+						fTheme.DrawFrameAPI(this.ObdelixHandle, this.BorderSize, Extensions.DrawMode.drwThemed, 0x4, this.BorderSides);
 						break;
 				}
 			}
