@@ -25,7 +25,7 @@ Partial Public Class frmFLAss
         regMain.Width = pnlMain.Width - (regMain.Left * 2)
         regMain.Height = (picLogo.Top - regMain.Top) - regMain.Margin.Top * 2
 
-        SetFormOptics(Me, KryptonManager, pnlMain)
+        SetFormOptics(Me, KryptonManager, pnlMain, Nothing)
         ' The title is everything before the last space, with "&" doubled so it is not read as a
         ' mnemonic. The rest goes to TextExtra. For example, "Foo Bar 2" gives Text "Foo Bar" and
         ' TextExtra "2".

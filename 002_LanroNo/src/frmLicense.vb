@@ -688,7 +688,7 @@ DoneDone:
 
                 ' The expiry date is appended only when it is non-empty and does not start with
                 ' "??".
-                If Not (LICInfos.strExpires = "") And Not (Left(LICInfos.strExpires, 2) = "??") Then
+                If Not (LICInfos.strExpires = "") And Not (Strings.Left(LICInfos.strExpires, 2) = "??") Then
 
                     strTemp = strTemp & vbCrLf & IIf(CurrLang = 0, " (Ablauf am ", " (Expires on ") _
                                       & LICInfos.strExpires & ")"

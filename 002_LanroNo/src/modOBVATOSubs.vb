@@ -939,7 +939,7 @@ Module modOBVATOSubs
     Public Function Encr(ByVal X As String, ByVal aValue As Byte) As String
         Dim N As Integer
         For N = 1 To Len(X)
-            Mid$(X, N, 1) = Chr$(Asc(Mid$(X, N, 1)) Xor aValue)
+            Mid$(X, N, 1) = Chr(Asc(Mid$(X, N, 1)) Xor aValue)
         Next N
         Return (X)
     End Function

@@ -1,1 +1,0 @@
-// Replacement for Krypton: placeholder
