@@ -4,6 +4,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Drawing.Printing;
 using System.Runtime.InteropServices;
+using System.Runtime.InteropServices.ComTypes;
 using System.Windows.Forms;
 using Microsoft.Office.Core;
 
@@ -52,7 +53,33 @@ namespace Word
       new COMException("Dieser Befehl ist nicht verfügbar, weil kein Dokument geöffnet ist.", unchecked((int)0x800A1098));
   }
 
-  public class Application : _Application { }
+  /// <summary>Word's application object; its connection points keep the event sinks that advise on them.</summary>
+  public class Application : _Application, IConnectionPointContainer
+  {
+    private readonly Dictionary<Guid, EventsPoint> points = new Dictionary<Guid, EventsPoint>();
+
+    public void FindConnectionPoint(ref Guid riid, out IConnectionPoint ppCP)
+    {
+      if (!points.TryGetValue(riid, out EventsPoint point)) points[riid] = point = new EventsPoint(this, riid);
+      ppCP = point;
+    }
+
+    public void EnumConnectionPoints(out IEnumConnectionPoints ppenum) => throw new NotImplementedException();
+  }
+
+  internal class EventsPoint : IConnectionPoint
+  {
+    private readonly IConnectionPointContainer owner;
+    private readonly Guid iid;
+    internal readonly Dictionary<int, object> Sinks = new Dictionary<int, object>();
+    private int cookies;
+    internal EventsPoint(IConnectionPointContainer owner, Guid iid) { this.owner = owner; this.iid = iid; }
+    public void GetConnectionInterface(out Guid pIID) => pIID = iid;
+    public void GetConnectionPointContainer(out IConnectionPointContainer ppCPC) => ppCPC = owner;
+    public void Advise(object pUnkSink, out int pdwCookie) => Sinks[pdwCookie = ++cookies] = pUnkSink;
+    public void Unadvise(int dwCookie) => Sinks.Remove(dwCookie);
+    public void EnumConnections(out IEnumConnections ppEnum) => throw new NotImplementedException();
+  }
 
   public class Documents : IEnumerable
   {
