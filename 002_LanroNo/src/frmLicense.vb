@@ -601,7 +601,7 @@ DoneDone:
 
                 If CurrLang = 0 Then
 
-                    strTemp = "Dies ist der erste Aufruf des Add-Ins '" & "DranoNia Falz & Lochmarken-Assistent" _
+                    strTemp = "Dies ist der erste Aufruf des Add-Ins '" & "DranoNia Falz && Lochmarken-Assistent" _
                                     & "'." & vbCrLf & vbCrLf & "Zunächst ist die notwendige Lizenzdatei einzubinden, die Sie per E-Mail erhalten " _
                                     & "und auf Ihrer Festplatte gespeichert haben. Klicken Sie nun auf 'Lizenzdatei einlesen', " _
                                     & "um diese Datei zu lokalisieren." & vbCrLf & vbCrLf & "Sollte Ihnen diese Datei (obvato word-flass.lic) nicht " _

@@ -30,7 +30,7 @@ class HostForm : Form
 {
   private readonly AddinHost host;
   private readonly MenuStrip menu = new MenuStrip();
-  private readonly TabControl tabs = new TabControl { Dock = DockStyle.Top, Height = 130 };
+  private readonly TabControl tabs = new TabControl { Dock = DockStyle.Top, Height = 150 };
   private readonly Label document = new Label { Dock = DockStyle.Top, Height = 24, TextAlign = ContentAlignment.MiddleLeft };
   private readonly ListView shapes = new ListView { Dock = DockStyle.Fill, View = System.Windows.Forms.View.Details, FullRowSelect = true };
   private readonly List<KeyValuePair<RibbonItem, Action<bool>>> visibility = new List<KeyValuePair<RibbonItem, Action<bool>>>();
@@ -135,7 +135,7 @@ class HostForm : Form
 
   private Control Group(Ribbon ribbon, RibbonItem group)
   {
-    GroupBox box = new GroupBox { Text = group.Label, Height = 95 };
+    GroupBox box = new GroupBox { Text = group.Label, Height = 115 };
     FlowLayoutPanel panel = new FlowLayoutPanel { Location = new Point(4, 16), AutoSize = true, WrapContents = false };
     box.Controls.Add(panel);
     foreach (RibbonItem i in group.Items) panel.Controls.Add(Control(ribbon, i));
