@@ -28,6 +28,22 @@ namespace ComponentFactory.Krypton.Toolkit
         public PaletteState StatePressed { get; }
         public PaletteState StateTracking { get; }
 
+        // As on Windows, a modal form closes after Click if its DialogResult (set before Click) is still set; Mono's
+        // Button would close it before Click, so the value goes into Mono's field first and is applied afterwards.
+        protected override void OnClick(EventArgs e)
+        {
+            Form form = FindForm();
+            DialogResult result = DialogResult;
+            if (form == null || !form.Modal || result == DialogResult.None) { base.OnClick(e); return; }
+            DialogResult = DialogResult.None;
+            FormResult.SetValue(form, result);
+            try { base.OnClick(e); }
+            finally { DialogResult = result; }
+            if (form.DialogResult != DialogResult.None) form.DialogResult = form.DialogResult;
+        }
+
+        static readonly System.Reflection.FieldInfo FormResult = typeof(Form).GetField("dialog_result", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+
         // LowProfile is a flat button without border over its parent's background.
         public ButtonStyle ButtonStyle
         {
@@ -181,6 +197,7 @@ namespace ComponentFactory.Krypton.Toolkit
         PaletteButtonSpecStyle type;
         Button button;
         ToolTip tips;
+        ContextMenuStrip menu;
 
         public event EventHandler Click;
 
@@ -193,7 +210,12 @@ namespace ComponentFactory.Krypton.Toolkit
         public PaletteButtonStyle Style { get; set; }
         public LabelStyle ToolTipStyle { get; set; }
         public string UniqueName { get; set; }
-        public ContextMenuStrip ContextMenuStrip { get; set; }
+        // Closed once an item's handlers have run: Mono leaves it open when a handler showed a modal dialog.
+        public ContextMenuStrip ContextMenuStrip
+        {
+            get { return menu; }
+            set { menu = value; if (value != null) value.ItemClicked += (s, e) => value.Close(ToolStripDropDownCloseReason.ItemClicked); }
+        }
 
         // The owner adds the button to its controls; tips (or null) shows ToolTipBody.
         internal Button CreateButton(ToolTip tips)
@@ -216,7 +238,7 @@ namespace ComponentFactory.Krypton.Toolkit
             string arrow = type == PaletteButtonSpecStyle.DropDown ? "▾" : type == PaletteButtonSpecStyle.ArrowLeft ? "◂" : type == PaletteButtonSpecStyle.ArrowRight ? "▸" : "";
             button.Text = (text + " " + arrow).Trim();
             button.Image = image;
-            button.Width = (button.Text == "" ? 0 : TextRenderer.MeasureText(button.Text, button.Font).Width) + (image == null ? 0 : image.Width + 2) + 8;
+            button.Width = (button.Text == "" ? 0 : TextRenderer.MeasureText(button.Text, button.Font).Width) + (image == null ? 0 : Math.Max(image.Width, 16) + 2) + 8;
             button.Dock = edge == PaletteRelativeEdgeAlign.Near ? DockStyle.Left : DockStyle.Right;
             button.Visible = visible;
             tips?.SetToolTip(button, toolTipBody);

@@ -7,22 +7,15 @@ namespace ComponentFactory.Krypton.Toolkit
 {
     public class KryptonForm : Form
     {
-        string title = "", textExtra = "";
-
         public PaletteMode PaletteMode { get; set; }
+        public string TextExtra { get; set; }
 
-        // The caption shows TextExtra after the title.
-        public string TextExtra { get { return textExtra; } set { textExtra = value ?? ""; base.Text = Caption(); } }
-
-        public override string Text { get { return title; } set { title = value ?? ""; base.Text = Caption(); } }
-
-        protected override CreateParams CreateParams
+        // Hiding a modal form ends its ShowDialog as on Windows; Mono does so only with a DialogResult, else its owner stays disabled.
+        protected override void SetVisibleCore(bool value)
         {
-            get { CreateParams cp = base.CreateParams; cp.Caption = Caption(); return cp; }
+            if (!value && Modal && DialogResult == DialogResult.None) DialogResult = DialogResult.Cancel;
+            base.SetVisibleCore(value);
         }
-
-        // "&&" in the title stands for one "&".
-        string Caption() { return (textExtra == "" ? title : title + " - " + textExtra).Replace("&&", "&"); }
     }
 
     public class KryptonManager : Component
@@ -67,8 +60,7 @@ namespace ComponentFactory.Krypton.Toolkit
         {
             SetStyle(ControlStyles.SupportsTransparentBackColor | ControlStyles.ResizeRedraw | ControlStyles.OptimizedDoubleBuffer, true);
             BackColor = Color.Transparent;
-            Padding = new Padding(1, CaptionHeight, 1, 1);
-            Panel = new KryptonPanel { Dock = DockStyle.Fill };
+            Panel = new KryptonPanel();
             Controls.Add(Panel);
             StateCommon = new PaletteState(Panel.StateCommon, Invalidate);
             StateNormal = new PaletteState(Panel.StateNormal, Invalidate);
@@ -84,6 +76,12 @@ namespace ComponentFactory.Krypton.Toolkit
 
         public void BeginInit() { }
         public void EndInit() { }
+
+        protected override void OnLayout(LayoutEventArgs e)
+        {
+            Panel.SetBounds(1, CaptionHeight, Width - 2, Height - CaptionHeight - 1);
+            base.OnLayout(e);
+        }
 
         protected override void OnPaint(PaintEventArgs e)
         {

@@ -93,7 +93,8 @@ namespace ComponentFactory.Krypton.Toolkit
     }
 
     // A WinForms ComboBox (the ComboBox property, inside a holder panel) with its button specs docked beside it;
-    // it shows StateActive's back colour while it has the focus. Events are raised with this control as sender.
+    // it shows StateActive's back colour while it has the focus, its own BackColor nowhere. Events are raised with
+    // this control as sender.
     public class KryptonComboBox : Control, ISupportInitialize
     {
         readonly ToolTip tips = new ToolTip();
@@ -102,12 +103,17 @@ namespace ComponentFactory.Krypton.Toolkit
         {
             TabStop = false;
             ComboBox = new ComboBox { Dock = DockStyle.Fill };
-            var holder = new Panel { Dock = DockStyle.Fill };
+            var holder = new Panel { Dock = DockStyle.Fill, BackColor = SystemColors.Window };
             holder.Controls.Add(ComboBox);
             Controls.Add(holder);
             StateActive = new PaletteComboState(ApplyBack);
             StateNormal = new PaletteComboState(ApplyBack);
-            ButtonSpecs = new ButtonSpecCollection<ButtonSpecAny>(spec => Controls.Add(spec.CreateButton(AllowButtonSpecToolTips ? tips : null)));
+            ButtonSpecs = new ButtonSpecCollection<ButtonSpecAny>(spec =>
+            {
+                Button button = spec.CreateButton(AllowButtonSpecToolTips ? tips : null);
+                button.BackColor = SystemColors.Control;
+                Controls.Add(button);
+            });
             ComboBox.DropDown += (s, e) => DropDown?.Invoke(this, e);
             ComboBox.SelectedIndexChanged += (s, e) => SelectedIndexChanged?.Invoke(this, e);
             ComboBox.GotFocus += (s, e) => ApplyBack();
