@@ -20,7 +20,7 @@ Partial Public Class frmFLAss
 
         If sender Is clFMArt Then
             ' The Art combos store the index, so the stored value depends on the item order. The
-            ' Dicke combos store the text instead.
+            ' Dicke combos store the index too.
             SaveSetting("DranoNia", "WdFLAss", "FMArt", sender.SelectedIndex)
         Else
             SaveSetting("DranoNia", "WdFLAss", "LMArt", sender.SelectedIndex)
@@ -36,9 +36,9 @@ Partial Public Class frmFLAss
         If Startup Then Exit Sub
 
         If sender Is clFMDicke Then
-            SaveSetting("DranoNia", "WdFLAss", "FMDicke", sender.Text)
+            SaveSetting("DranoNia", "WdFLAss", "FMDicke", sender.SelectedIndex)
         Else
-            SaveSetting("DranoNia", "WdFLAss", "LMDicke", sender.Text)
+            SaveSetting("DranoNia", "WdFLAss", "LMDicke", sender.SelectedIndex)
         End If
         Changed = True
     End Sub

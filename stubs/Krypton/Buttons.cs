@@ -28,22 +28,6 @@ namespace ComponentFactory.Krypton.Toolkit
         public PaletteState StatePressed { get; }
         public PaletteState StateTracking { get; }
 
-        // As on Windows, a modal form closes after Click if its DialogResult (set before Click) is still set; Mono's
-        // Button would close it before Click, so the value goes into Mono's field first and is applied afterwards.
-        protected override void OnClick(EventArgs e)
-        {
-            Form form = FindForm();
-            DialogResult result = DialogResult;
-            if (form == null || !form.Modal || result == DialogResult.None) { base.OnClick(e); return; }
-            DialogResult = DialogResult.None;
-            FormResult.SetValue(form, result);
-            try { base.OnClick(e); }
-            finally { DialogResult = result; }
-            if (form.DialogResult != DialogResult.None) form.DialogResult = form.DialogResult;
-        }
-
-        static readonly System.Reflection.FieldInfo FormResult = typeof(Form).GetField("dialog_result", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
-
         // LowProfile is a flat button without border over its parent's background.
         public ButtonStyle ButtonStyle
         {
