@@ -40,7 +40,7 @@ Module modKrypton
 
         ' "-1" means the user has saved no palette, so one is derived from the office suite's
         ' version and theme.
-        osValue = GetSetting("SmartTools", "WdFLAss", "PaletteMode", "-1")
+        osValue = GetSetting("DranoNia", "WdFLAss", "PaletteMode", "-1")
         If osValue = "-1" Then
             Select Case GetApplicationVersion()
                 Case 9, 10
@@ -80,7 +80,7 @@ Module modKrypton
 
             ' White is the end colour of the panel gradient.
             aPanel.StateNormal.Color2 = Color.White
-            osValue = GetSetting("SmartTools", "WdFLAss", "Gradient", "-1")
+            osValue = GetSetting("DranoNia", "WdFLAss", "Gradient", "-1")
             ' With no saved value, the gradient defaults to case 4, RadialTopLeft.
             If osValue = "-1" Then osValue = "4"
             With aPanel
@@ -92,14 +92,14 @@ Module modKrypton
                     Case 4 : .StateNormal.ColorStyle = PaletteColorStyle.RadialTopLeft
                     Case 5 : .StateNormal.ColorStyle = PaletteColorStyle.RadialCenter
                 End Select
-                osValue = GetSetting("SmartTools", "WdFLAss", "GradientAngle", "-135")
+                osValue = GetSetting("DranoNia", "WdFLAss", "GradientAngle", "-135")
                 ' Val returns 0 for non-numeric text, so a bad saved angle gives 0 degrees.
                 .StateNormal.ColorAngle = Val(osValue)
             End With
 
         End If
 
-        osValue = GetSetting("SmartTools", "WdFLAss", "TaskpanesPalette", "0")
+        osValue = GetSetting("DranoNia", "WdFLAss", "TaskpanesPalette", "0")
         Select Case Val(osValue)
             ' The form's own PaletteMode is used here, not mainPalette.
             Case 0 : panesPalette = aForm.PaletteMode
