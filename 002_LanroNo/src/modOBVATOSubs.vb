@@ -569,7 +569,7 @@ Module modOBVATOSubs
         strHelpnameW16 = GetSetting("DranoNia", "WdFLAss", "Doku")
         WriteLOG("HKCU/Doku: " & strHelpnameW16)
         If strHelpnameW16 = "" Then
-            strHelpnameW16 = My.Computer.Registry.LocalMachine.GetValue("Software\DranoNia\WdFLAss\Doku", "")
+            strHelpnameW16 = My.Computer.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\DranoNia\WdFLAss", "Doku", "")
             WriteLOG("HKLM/Doku: " & strHelpnameW16)
         End If
         If strHelpnameW16 = "" Or Dir$(strHelpnameW16) = "" Then
