@@ -6,4 +6,9 @@ dotnet build FalzLochmarken.slnx -nologo -v q -clp:ErrorsOnly
 [ "$1" = test ] || exit 0
 runner=$(dotnet nuget locals global-packages -l | sed 's/^[^:]*: *//')/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 export MONO_IOMAP=all HOME=$(mktemp -d)
-xvfb-run -a mono "$runner" out/ObroVik.Tests.dll out/LanroNo.Tests.dll -noshadow -parallel none -xml out/test-results.xml
+# One runner process an assembly: Mono's Windows Forms does not survive a second AppDomain.
+status=0
+for t in ObroVik LanroNo; do
+  xvfb-run -a mono "$runner" out/$t.Tests.dll -noshadow -parallel none -xml out/$t.Tests.xml || status=1
+done
+exit $status
