@@ -39,10 +39,10 @@ Public Class DialogTests
     Public Sub HelpFromRibbonAndFromDialogWithoutManualShowsHint()
         Dim messages As New List(Of String)
         Run(Sub()
-                OnMessage(Sub(t) messages.Add(t), "OK")
+                Answer("OK", messages)
                 ClickRibbon("rbtnHelp")
                 InDialog(Sub(m)
-                             OnMessage(Sub(t) messages.Add(t), "OK")
+                             Answer("OK", messages)
                              TestHost.Click(m, "Hilfe")
                          End Sub)
             End Sub)
@@ -112,8 +112,7 @@ Public Class DialogTests
                              Find(m, "clUmschlag").SelectedIndex = 1
                              TestHost.Click(m, "<< Eintragen")
                              values = {Find(m, "txtFMOben").Text, Find(m, "txtLMOben").Text}
-                             OnMessage(Sub(t)
-                                       End Sub, "Verwerfen")
+                             Answer("Verwerfen", New List(Of String))
                          End Sub)
             End Sub)
         ' A5 envelope: fold at 11 cm; punch mark at half the A4 page's height.
@@ -125,7 +124,7 @@ Public Class DialogTests
         Dim messages As New List(Of String)
         Run(Sub()
                 InDialog(Sub(m)
-                             OnMessage(Sub(t) messages.Add(t), "Zurück zu Word")
+                             Answer("Zurück zu Word", messages)
                              SwitchMenu(m, 0)
                          End Sub, close:=False)
             End Sub)
@@ -147,7 +146,7 @@ Public Class DialogTests
         Try
             Run(Sub()
                     Dim help = Sub()
-                                   OnMessage(Sub(t) messages.Add(t), "OK")
+                                   Answer("OK", messages)
                                    ClickRibbon("rbtnHelp")
                                End Sub
                     help()                                                ' nothing: hint
@@ -250,7 +249,7 @@ Public Class DialogTests
                              SaveSetting("DranoNia", "WdFLAss", "BestellDOC", "/fehlt/Bestellformular.pdf")
                              licence(Sub(l)
                                          ' No program here opens the order form: the code offers the online shop, which the test declines.
-                                         OnMessage(Sub(t) messages.Add(t), "Cancel")
+                                         Answer("Cancel", messages)
                                          TestHost.Click(l, "Vollversion bestellen")
                                      End Sub)
                          End Sub)
@@ -278,8 +277,7 @@ Public Class DialogTests
                              CType(Find(m, "obPrinterPaperSize"), RadioButton).PerformClick()
                              Find(m, "clPapersize").SelectedIndex = 1
                              eintragen(0)                                  ' C6, A3 paper
-                             OnMessage(Sub(t)
-                                       End Sub, "Verwerfen")
+                             Answer("Verwerfen", New List(Of String))
                          End Sub)
             End Sub)
         Dim v = Function(fm As Double, lm As Double) Format(fm, "0.00") & "|" & Format(lm, "0.00")
@@ -300,7 +298,7 @@ Public Class DialogTests
             Run(Sub()
                     InDialog(Sub(m) SwitchMenu(m, 0), close:=False)
                     InDialog(Sub(m)
-                                 OnMessage(Sub(t) messages.Add(t), "Zurück zu Word")
+                                 Answer("Zurück zu Word", messages)
                                  SwitchMenu(m, 1)
                              End Sub, close:=False)
                 End Sub)
@@ -330,11 +328,6 @@ Public Class DialogTests
             TestHost.Shutdown()
         End Try
         Assert.Empty(failures)
-    End Sub
-
-    Private Shared Sub ClickRibbon(id As String)
-        Dim ribbon As Word.Ribbon = TestHost.Host.Addins.First(Function(a) TypeOf a.Instance Is LanroNo.AddinModule).Ribbon
-        ribbon.Click(ribbon.Find(id))
     End Sub
 
     ''' <summary>Opens the main dialog by the ribbon's Insert button, acts in it and (close) leaves it with its own button.</summary>
@@ -368,19 +361,6 @@ Public Class DialogTests
         timer.Start()
     End Sub
 
-    ''' <summary>Answers the next message (MsgBox or MsgBoxEx) with the button of that text and hands its text to seen.</summary>
-    Private Shared Sub OnMessage(seen As Action(Of String), button As String)
-        WhenForm(Function(f) TypeOf f Is LanroNo.frmMsgBoxEx OrElse f.GetType().Name = "MessageBoxForm",
-                 Sub(f)
-                     If TypeOf f Is LanroNo.frmMsgBoxEx Then
-                         seen(Find(f, "lblPrompt").Text)
-                     Else
-                         seen(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                     End If
-                     CType(All(f).First(Function(c) TypeOf c Is Button AndAlso c.Visible AndAlso c.Text.Trim() = button), Button).PerformClick()
-                 End Sub)
-    End Sub
-
     ''' <summary>"Weitere Brieffunktionen", then the menu item with that index.</summary>
     Private Shared Sub SwitchMenu(m As Form, index As Integer)
         CType(All(m).First(Function(c) TypeOf c Is Button AndAlso c.Visible AndAlso c.Text.StartsWith("Weitere Brieffunktionen")), Button).PerformClick()
@@ -404,10 +384,6 @@ Public Class DialogTests
 
     Private Shared Function Find(f As Control, name As String) As Object
         Return f.Controls.Find(name, True).First()
-    End Function
-
-    Private Shared Function All(c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(All(x)))
     End Function
 
 #End Region

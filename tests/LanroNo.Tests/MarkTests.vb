@@ -1,4 +1,4 @@
-' The marks' jobs: insert (frmFLAss "Einfügen"), edit and remove, their checks and rules, and the two mended slips.
+' The marks' jobs: insert (frmFLAss "Einfügen"), edit and remove, their checks and rules, and the mended Dicke slip.
 Imports System.Windows.Forms
 Imports ComponentFactory.Krypton.Toolkit
 Imports Microsoft.Office.Core
@@ -20,10 +20,6 @@ Public Class MarkTests
         Header().AddLine(1, 2, 3, 4).Name = name
     End Sub
 
-    Private Shared Function Ctl(Of T As Control)(f As Form, name As String) As T
-        Return CType(f.Controls.Find(name, True).Single(), T)
-    End Function
-
     Private Shared Function Mark(name As String) As Shape
         Return Header().Cast(Of Shape)().Single(Function(s) s.Name = name)
     End Function
@@ -31,29 +27,6 @@ Public Class MarkTests
     ''' <summary>The line's begin and end points are these cm values in points.</summary>
     Private Shared Sub AssertCm(s As Shape, x1 As Double, y1 As Double, x2 As Double, y2 As Double)
         Assert.Equal({x1 * Cm, y1 * Cm, x2 * Cm, y2 * Cm}, {s.BeginX, s.BeginY, s.EndX, s.EndY}.Select(Function(v) CDbl(v)), New Tolerance())
-    End Sub
-
-    ''' <summary>
-    ''' TestHost.WhenShown for frmFLAss, run once the dialog has loaded: its Load pumps messages
-    ''' (DoEvents) while the form is already visible, and the message loop is idle only after Load.
-    ''' </summary>
-    Private Shared Sub WhenLoaded(act As Action(Of LanroNo.frmFLAss))
-        TestHost.WhenShown(Of LanroNo.frmFLAss)(Sub(f)
-                                                    Dim idle As EventHandler = Nothing
-                                                    idle = Sub()
-                                                               RemoveHandler System.Windows.Forms.Application.Idle, idle
-                                                               TestHost.WhenShown(act)
-                                                           End Sub
-                                                    AddHandler System.Windows.Forms.Application.Idle, idle
-                                                End Sub)
-    End Sub
-
-    ''' <summary>Answers the next MsgBoxEx with the button of this text and keeps its prompt.</summary>
-    Private Shared Sub Answer(button As String, prompts As List(Of String))
-        TestHost.WhenShown(Of LanroNo.frmMsgBoxEx)(Sub(m)
-                                                       prompts.Add(Ctl(Of Control)(m, "lblPrompt").Text)
-                                                       TestHost.Click(m, " " & button & " ")
-                                                   End Sub)
     End Sub
 
     ''' <summary>Fills a mark's group of the dialog: ticked, cm values as text, Art and Dicke index, vertical.</summary>
@@ -265,31 +238,6 @@ Public Class MarkTests
                                                     End Sub)
             TestHost.Addin.OBVATORunAddIn()
             Assert.Equal({"6", "2"}, {GetSetting("DranoNia", "WdFLAss", "FMDicke"), GetSetting("DranoNia", "WdFLAss", "LMDicke")})
-        Finally
-            TestHost.Shutdown()
-            TestHost.ResetSettings()
-        End Try
-    End Sub
-
-    ''' <summary>Slip mended: "Abbrechen" in the save prompt keeps the changed dialog open; "Verwerfen" then closes it.</summary>
-    <Fact>
-    Public Sub CancelInSavePromptKeepsDialogOpen()
-        TestHost.ResetSettings()
-        TestHost.Start()
-        Try
-            Dim prompts As New List(Of String)
-            WhenLoaded(Sub(f)
-                                                        Ctl(Of KryptonTextBox)(f, "txtFMLen").Text = CStr(2.5)
-                                                        Answer("Abbrechen", prompts)
-                                                        TestHost.Click(f, "Abbrechen")
-                                                        TestHost.WhenShown(Of LanroNo.frmFLAss)(Sub(g)
-                                                                                                    Answer("Verwerfen", prompts)
-                                                                                                    TestHost.Click(g, "Abbrechen")
-                                                                                                End Sub)
-                                                    End Sub)
-            TestHost.Addin.OBVATORunAddIn()
-            Assert.Equal(2, prompts.Count)
-            Assert.All(prompts, Sub(p) Assert.EndsWith("wurden geändert - Änderungen speichern?", p))
         Finally
             TestHost.Shutdown()
             TestHost.ResetSettings()

@@ -9,10 +9,6 @@ Imports Xunit
 Public Class OptionsTests
     Private Const InsTabGroup As String = "obdelixRibbonGroup_cfbe5229f154434aa03a2bbea856ee31"
 
-    Private Shared Function Ctl(Of T As Control)(f As Control, name As String) As T
-        Return PresetTests.Ctl(Of T)(f, name)
-    End Function
-
     Private Shared Function Setting(key As String) As String
         Return GetSetting("DranoNia", "WdFLAss", key, "")
     End Function
@@ -23,25 +19,12 @@ Public Class OptionsTests
         c.Controls.OfType(Of Button)().ElementAt(c.ButtonSpecs.ToList().FindIndex(Function(s) s.Type = type)).PerformClick()
     End Sub
 
-    ''' <summary>Answers the next standard MessageBox (MsgBox) with this button and keeps its caption.</summary>
-    Private Shared Sub AnswerMsgBox(button As String, seen As List(Of String))
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   Dim m = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso x.GetType().Assembly Is GetType(Form).Assembly)
-                                   If m Is Nothing Then Return
-                                   timer.Dispose()
-                                   seen.Add(m.Text)
-                                   TestHost.Click(m, button)
-                               End Sub
-        timer.Start()
-    End Sub
-
     <Fact>
     Public Sub OptionsFromRibbonShowOnlyTheirPageSaveChoicesAndSetInsertTabGroupOnClose()
         Dim host = PresetTests.StartClean()
         Try
             Dim pages As String() = Nothing, groupWhileOpen = False
-            PresetTests.WhenLoaded(Sub(f)
+            TestHost.WhenLoaded(Sub(f)
                                        pages = Ctl(Of KryptonNavigator)(f, "regMain").Pages.Where(Function(p) p.Visible).Select(Function(p) p.Name).ToArray()
                                        Ctl(Of CheckBox)(f, "cbDoProto").Checked = True
                                        Arrow(f, "clPaletteMode", PaletteButtonSpecStyle.ArrowRight)
@@ -54,7 +37,7 @@ Public Class OptionsTests
                                        groupWhileOpen = host.Addins(0).Ribbon.Find(InsTabGroup).Visible
                                        TestHost.Click(f, "Schließen")
                                    End Sub)
-            PresetTests.ClickRibbon("rbtnOptions")
+            TestHost.ClickRibbon("rbtnOptions")
 
             Assert.Equal({"pgOptions"}, pages)
             ' Office 2010 defaults (palette 5, task panes 6, gradient 4, angle -135) moved by one step each.
@@ -75,17 +58,17 @@ Public Class OptionsTests
             Dim log = Path.Combine(Path.GetDirectoryName(PresetTests.DatFile), "ErrorLOG.txt")
             Dim content = File.ReadAllText(log)
             Dim clip = "", afterNo = False, afterYes = True, seen As New List(Of String)
-            PresetTests.WhenLoaded(Sub(f)
-                                       AnswerMsgBox("OK", seen) : Ctl(Of Button)(f, "btnLOGClipboard").PerformClick()
+            TestHost.WhenLoaded(Sub(f)
+                                       Answer("OK", seen) : Ctl(Of Button)(f, "btnLOGClipboard").PerformClick()
                                        clip = Clipboard.GetText()
-                                       AnswerMsgBox("No", seen) : Ctl(Of Button)(f, "btnLOGDelete").PerformClick()
+                                       Answer("No", seen) : Ctl(Of Button)(f, "btnLOGDelete").PerformClick()
                                        afterNo = File.Exists(log)
-                                       AnswerMsgBox("Yes", seen) : Ctl(Of Button)(f, "btnLOGDelete").PerformClick()
+                                       Answer("Yes", seen) : Ctl(Of Button)(f, "btnLOGDelete").PerformClick()
                                        afterYes = File.Exists(log)
-                                       AnswerMsgBox("OK", seen) : Ctl(Of Button)(f, "btnLOGClipboard").PerformClick()
+                                       Answer("OK", seen) : Ctl(Of Button)(f, "btnLOGClipboard").PerformClick()
                                        TestHost.Click(f, "Schließen")
                                    End Sub)
-            PresetTests.ClickRibbon("rbtnOptions")
+            TestHost.ClickRibbon("rbtnOptions")
 
             Assert.Contains("! No LIC", content)
             Assert.Equal(content, clip)
@@ -108,7 +91,7 @@ Public Class OptionsTests
         Try
             Dim manager As New KryptonManager(New Container())
             Dim pal = PaletteModeManager.ProfessionalSystem, style = PaletteColorStyle.Inherit, angle = 0F, panes = PaletteMode.ProfessionalSystem, optionsIndex = -2
-            PresetTests.WhenLoaded(Sub(f)
+            TestHost.WhenLoaded(Sub(f)
                                        pal = manager.GlobalPaletteMode
                                        style = Ctl(Of KryptonPanel)(f, "pnlMain").StateNormal.ColorStyle
                                        angle = Ctl(Of KryptonPanel)(f, "pnlMain").StateNormal.ColorAngle
@@ -117,7 +100,7 @@ Public Class OptionsTests
                                        TestHost.Click(f, "Abbrechen")
                                    End Sub)
             manager.GlobalPaletteMode = PaletteModeManager.ProfessionalSystem
-            PresetTests.ClickRibbon("rbtnRunAddIn")
+            TestHost.ClickRibbon("rbtnRunAddIn")
 
             ' The options page was never loaded (its palette list has no selection), so SetFormOptics alone set these.
             Assert.Equal(-1, optionsIndex)

@@ -43,35 +43,6 @@ Public Class PresetTests
         If File.Exists(DatFile) Then File.Delete(DatFile)
     End Sub
 
-    Friend Shared Sub ClickRibbon(id As String)
-        Dim ribbon = TestHost.Host.Addins(0).Ribbon
-        ribbon.Click(ribbon.Find(id))
-    End Sub
-
-    Friend Shared Function Ctl(Of T As Control)(f As Control, controlName As String) As T
-        Return CType(f.Controls.Find(controlName, True).Single(), T)
-    End Function
-
-    ''' <summary>TestHost.WhenShown for frmFLAss once its Load (which pumps messages) has ended.</summary>
-    Friend Shared Sub WhenLoaded(act As Action(Of LanroNo.frmFLAss))
-        TestHost.WhenShown(Of LanroNo.frmFLAss)(Sub(f)
-                                                    Dim idle As EventHandler = Nothing
-                                                    idle = Sub()
-                                                               RemoveHandler Application.Idle, idle
-                                                               TestHost.WhenShown(act)
-                                                           End Sub
-                                                    AddHandler Application.Idle, idle
-                                                End Sub)
-    End Sub
-
-    ''' <summary>Answers the next MsgBoxEx with this button and keeps its prompt.</summary>
-    Friend Shared Sub Answer(button As String, prompts As List(Of String))
-        TestHost.WhenShown(Of LanroNo.frmMsgBoxEx)(Sub(m)
-                                                       prompts.Add(Ctl(Of Control)(m, "lblPrompt").Text)
-                                                       TestHost.Click(m, " " & button & " ")
-                                                   End Sub)
-    End Sub
-
     ''' <summary>Answers the next InpBoxEx with this name (OK), or cancels it for Nothing.</summary>
     Private Shared Sub Enter(text As String)
         TestHost.WhenShown(Of LanroNo.frmInpBoxEx)(Sub(d)
@@ -216,12 +187,12 @@ Public Class PresetTests
             WhenLoaded(Sub(f)
                            Press(f, 2)
                            Field(f, "txtFMOben").Text = "12.5"
-                           PresetTests.Answer(answer, prompts)
+                           TestHost.Answer(answer, prompts)
                            TestHost.Click(f, "Abbrechen")
                            ' Still shown on the dialog's next turn: closed then with Verwerfen.
                            TestHost.WhenShown(Of LanroNo.frmFLAss)(Sub(g)
                                                                        openAfter = True
-                                                                       PresetTests.Answer("Verwerfen", prompts)
+                                                                       TestHost.Answer("Verwerfen", prompts)
                                                                        TestHost.Click(g, "Abbrechen")
                                                                    End Sub)
                        End Sub)

@@ -1,4 +1,5 @@
 ' Test fixture: starts LanroNo.AddinModule in the Word stand-in as WordHost does and answers the add-in's modal forms.
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports Word
 
@@ -44,14 +45,14 @@ Public Module TestHost
     End Property
 
     ''' <summary>
-    ''' Runs act once on the first visible form of type T, from a WinForms timer of this thread, so
+    ''' Runs act once on the first visible form of type T (that matches, if match is given), from a WinForms timer of this thread, so
     ''' it runs inside the ShowDialog that the next step of the test causes. If act throws, the form
     ''' is closed and Shutdown fails the test.
     ''' </summary>
-    Public Sub WhenShown(Of T As Form)(act As Action(Of T))
+    Public Sub WhenShown(Of T As Form)(act As Action(Of T), Optional match As Func(Of T, Boolean) = Nothing)
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
-                                   Dim f As T = System.Windows.Forms.Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
+                                   Dim f As T = System.Windows.Forms.Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible AndAlso (match Is Nothing OrElse match(x)))
                                    If f Is Nothing Then Return
                                    timer.Dispose()
                                    timers.Remove(timer)
@@ -72,8 +73,44 @@ Public Module TestHost
         CType(All(f).First(Function(c) TypeOf c Is Button AndAlso c.Visible AndAlso c.Text = text), Button).PerformClick()
     End Sub
 
-    Private Function All(c As Control) As IEnumerable(Of Control)
+    Public Function All(c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(All(x)))
+    End Function
+
+    ''' <summary>
+    ''' WhenShown for frmFLAss, run once the dialog has loaded: its Load pumps messages
+    ''' (DoEvents) while the form is already visible, and the message loop is idle only after Load.
+    ''' </summary>
+    Public Sub WhenLoaded(act As Action(Of LanroNo.frmFLAss))
+        WhenShown(Of LanroNo.frmFLAss)(Sub(f)
+                                           Dim idle As EventHandler = Nothing
+                                           idle = Sub()
+                                                      RemoveHandler System.Windows.Forms.Application.Idle, idle
+                                                      WhenShown(act)
+                                                  End Sub
+                                           AddHandler System.Windows.Forms.Application.Idle, idle
+                                       End Sub)
+    End Sub
+
+    ''' <summary>Answers the next message (MsgBoxEx or MsgBox) with the button of this text and keeps its prompt.</summary>
+    Public Sub Answer(button As String, prompts As List(Of String))
+        WhenShown(Of Form)(Sub(f)
+                               If TypeOf f Is LanroNo.frmMsgBoxEx Then
+                                   prompts.Add(Ctl(Of Control)(f, "lblPrompt").Text)
+                               Else
+                                   prompts.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                               End If
+                               CType(All(f).First(Function(c) TypeOf c Is Button AndAlso c.Visible AndAlso c.Text.Trim() = button), Button).PerformClick()
+                           End Sub, Function(f) TypeOf f Is LanroNo.frmMsgBoxEx OrElse f.GetType().Name = "MessageBoxForm")
+    End Sub
+
+    Public Sub ClickRibbon(id As String)
+        Dim ribbon As Word.Ribbon = Host.Addins.First(Function(a) TypeOf a.Instance Is LanroNo.AddinModule).Ribbon
+        ribbon.Click(ribbon.Find(id))
+    End Sub
+
+    Public Function Ctl(Of T As Control)(f As Control, controlName As String) As T
+        Return CType(f.Controls.Find(controlName, True).Single(), T)
     End Function
 
     ''' <summary>Word's exit (AddinBeginShutdown, disconnection); drops timers of forms that never came; fails on a host error that the add-in swallowed.</summary>
