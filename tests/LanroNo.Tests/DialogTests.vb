@@ -10,7 +10,6 @@ Public Class DialogTests
     Private Const Manual As String = "Dokumentation DranoNia Falz & Lochmarken-Assistent für Word.pdf"
     Private Const Hint As String = "Sie finden eine Kurz-Anleitung zu diesem Add-In im Start-Menü unter 'Programme-DranoNia'..."
     Private Shared ReadOnly failures As New List(Of String)
-    Private Shared ReadOnly timers As New List(Of Timer)
 
 #Region "Jobs"
 
@@ -73,10 +72,10 @@ Public Class DialogTests
         Run(Sub()
                 InDialog(Sub(m)
                              Find(m, "regMain").SelectedPage = Find(m, "pgHint")
-                             WhenForm(Function(f) f.Text.StartsWith("wdDialogFilePageSetup"), Sub(d)
-                                                                                                   title = d.Text
-                                                                                                   TestHost.Click(d, "Abbrechen")
-                                                                                               End Sub)
+                             TestHost.WhenShown(Of Form)(Sub(d)
+                                                             title = d.Text
+                                                             TestHost.Click(d, "Abbrechen")
+                                                         End Sub, Function(f) f.Text.StartsWith("wdDialogFilePageSetup"))
                              TestHost.Click(m, "Seite einrichten")
                          End Sub)
             End Sub)
@@ -184,11 +183,10 @@ Public Class DialogTests
             Run(Sub()
                     InDialog(Sub(m)
                                  TestHost.WhenShown(Of LanroNo.frmLicense)(Sub(l)
-                                                                               WhenForm(Function(f) f.Text = "Speicherort der Lizenzdatei lokalisieren:",
-                                                                                        Sub(d)
+                                                                               TestHost.WhenShown(Of Form)(Sub(d)
                                                                                             All(d).OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.Text = "").Text = lic
                                                                                             TestHost.Click(d, "Open")
-                                                                                        End Sub)
+                                                                                        End Sub, Function(f) f.Text = "Speicherort der Lizenzdatei lokalisieren:")
                                                                                TestHost.Click(l, "Lizenz-Datei einlesen")
                                                                                stillShown = l.Visible
                                                                                state = Find(l, "lblLicense").Text
@@ -323,8 +321,6 @@ Public Class DialogTests
         Try
             steps()
         Finally
-            timers.ForEach(Sub(t) t.Dispose())
-            timers.Clear()
             TestHost.Shutdown()
         End Try
         Assert.Empty(failures)
@@ -341,24 +337,6 @@ Public Class DialogTests
                                                     End If
                                                 End Sub)
         ClickRibbon("rbtnRunAddIn")
-    End Sub
-
-    ''' <summary>Runs act on the first visible form that matches, during the modal loop the next step causes; a failing act closes the form.</summary>
-    Private Shared Sub WhenForm(match As Func(Of Form, Boolean), act As Action(Of Form))
-        Dim timer As New Timer With {.Interval = 50}
-        timers.Add(timer)
-        AddHandler timer.Tick, Sub()
-                                   Dim f As Form = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(x) x.Visible AndAlso match(x))
-                                   If f Is Nothing Then Return
-                                   timer.Dispose()
-                                   Try
-                                       act(f)
-                                   Catch e As Exception
-                                       failures.Add(e.ToString())
-                                       f.Close()
-                                   End Try
-                               End Sub
-        timer.Start()
     End Sub
 
     ''' <summary>"Weitere Brieffunktionen", then the menu item with that index.</summary>
