@@ -318,8 +318,8 @@ Partial Public Class frmFLAss
             ReDim Preserve arrFLDefs(cntFLDefs)
             intArrPointer = cntFLDefs
             arrFLDefs(intArrPointer).strDefDescr = strDefName
-            Changed = True
             FillDefList(strDefName)
+            Changed = True
         ElseIf e.ClickedItem Is cmsAddNewDefCopy Then
             strDefName = clDefinitions.Text
             ' The source slot is captured before the prompt, because choosing Save writes the

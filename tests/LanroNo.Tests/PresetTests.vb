@@ -97,6 +97,7 @@ Public Class PresetTests
                            Answer("Löschen", prompts) : Press(f, 3)
                            Enter("Leer") : AddMenu(f, 0)
                            last = Listed(f)
+                           Answer("Speichern", prompts)
                            TestHost.Click(f, "Abbrechen")
                        End Sub)
             ClickRibbon("rbtnRunAddIn")
@@ -104,12 +105,12 @@ Public Class PresetTests
             Assert.Equal(Defaults, first)
             Assert.Equal("14.85", lmOben)
             Assert.False(fmOn)
-            Assert.Equal({"Definition 'Falzmarke A4/C6-Umschlag' wirklich löschen?"}, prompts)
+            Assert.Equal({"Definition 'Falzmarke A4/C6-Umschlag' wirklich löschen?", "Einstellungen 'Leer' wurden geändert - Änderungen speichern?"}, prompts)
             Assert.Equal({"Lochmarke A4/Hochformat", "Lochmarke A5 quer", "Leer"}, last)
-            ' The new, empty preset lives in memory only; copy, rename, save and delete rewrite the file.
+            ' Copy, rename, save and delete rewrite the file; the new, empty preset is written by the close prompt's Speichern.
             Dim recs = Records()
-            Assert.Equal({"Lochmarke A4/Hochformat", "Lochmarke A5 quer"}, recs.Select(AddressOf Name))
-            Assert.Equal({14.85F, 10.5F}, recs.Select(Function(r) Sng(r, 78)))
+            Assert.Equal({"Lochmarke A4/Hochformat", "Lochmarke A5 quer", "Leer"}, recs.Select(AddressOf Name))
+            Assert.Equal({14.85F, 10.5F, 0F}, recs.Select(Function(r) Sng(r, 78)))
         Finally
             StopClean()
         End Try
