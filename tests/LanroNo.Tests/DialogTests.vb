@@ -137,7 +137,8 @@ Public Class DialogTests
     <Fact>
     Public Sub HelpOpensManualOfDokuSettingElseHklmElseBesideAddInElseHint()
         ' With no program here to open documents, runURL reports the path it was given: that is the manual it opens.
-        Dim folder As String = Path.GetDirectoryName(GetType(LanroNo.AddinModule).Assembly.Location)
+        ' The add-in looks beside My.Application.Info.DirectoryPath: the entry program's folder, or the add-in's own where there is none (Word).
+        Dim folder As String = Path.GetDirectoryName(If(Assembly.GetEntryAssembly(), GetType(LanroNo.AddinModule).Assembly).Location)
         Dim doku As String = Path.GetTempFileName()
         Dim hklm As String = Path.GetTempFileName()
         Dim hadHklm As Boolean = Registry.LocalMachine.OpenSubKey("Software\DranoNia") IsNot Nothing
