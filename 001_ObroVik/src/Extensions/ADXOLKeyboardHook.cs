@@ -91,26 +91,26 @@ namespace ObroVik.Extensions
 
           if (copyPasteOperation)
           {
-            lockMessage = PreProcessCustomKey((int)wParam, (int)lParam, isAlt);
+            lockMessage = PreProcessCustomKey((int)wParam, unchecked((int)lParam.ToInt64()), isAlt);
             if (!lockMessage)
             {
-              lockMessage = ProcessKeyAction((int)wParam, (int)lParam);
+              lockMessage = ProcessKeyAction((int)wParam, unchecked((int)lParam.ToInt64()));
             }
           }
           else if (Array.IndexOf(SearchKeys, key) >= 0)
           {
-            if (ProcessKeyAction((int)wParam, (int)lParam))
+            if (ProcessKeyAction((int)wParam, unchecked((int)lParam.ToInt64())))
             {
               if (key != Keys.Escape) lockMessage = true;
             }
           }
           else if (Array.IndexOf(SearchArrow, key) >= 0) 
           {
-            ProcessArrowAction((int)wParam, (int)lParam);
+            ProcessArrowAction((int)wParam, unchecked((int)lParam.ToInt64()));
           }
           else if (isValidButWithoutControl || isBigLetter || key == Keys.Tab || key == Keys.Enter) 
           {
-            lockMessage = PreProcessCustomKey((int)wParam, (int)lParam, isAlt);
+            lockMessage = PreProcessCustomKey((int)wParam, unchecked((int)lParam.ToInt64()), isAlt);
 
             if (!lockMessage && (isValidButWithoutControl) && fFormHandle != IntPtr.Zero)
             {
@@ -119,10 +119,10 @@ namespace ObroVik.Extensions
               obdelixKeyEvent.Shift = isShift;
               obdelixKeyEvent.KeyCode = key;
               obdelixKeyEvent.State = AuditKeys[key].State;
-              obdelixKeyEvent.KeyValue = (int)lParam;
+              obdelixKeyEvent.KeyValue = unchecked((int)lParam.ToInt64());
               keyFilterAction = GetKeyFilterAction();
               if (keyFilterAction == OBDELIXKeyFilterAction.SendToObdelixForm)
-                lockMessage = ProcessKeyAction((int)wParam, (int)lParam);
+                lockMessage = ProcessKeyAction((int)wParam, unchecked((int)lParam.ToInt64()));
             }
           }
         }
