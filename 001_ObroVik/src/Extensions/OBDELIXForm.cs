@@ -416,7 +416,8 @@ namespace ObroVik.Extensions
                 border = ThemeItemColor.Border;
                 fill = ThemeItemColor.Background;
 	        }
-            Graphics grObject = Graphics.FromHdc(WindowsAPI.GetWindowDC(ObdelixHandle));
+            IntPtr hdc = WindowsAPI.GetWindowDC(ObdelixHandle);
+            Graphics grObject = Graphics.FromHdc(hdc);
             WindowsAPI.RECT wndRect;
             WindowsAPI.GetWindowRect(ObdelixHandle, out wndRect);
             WindowsAPI.OffsetRect(ref wndRect, -wndRect.Left, -wndRect.Top);
@@ -462,6 +463,7 @@ namespace ObroVik.Extensions
                     grRgn.Dispose();
                 if (grObject != null)
                     grObject.Dispose();
+                WindowsAPI.ReleaseDC(ObdelixHandle, hdc);
             }
         }
     
