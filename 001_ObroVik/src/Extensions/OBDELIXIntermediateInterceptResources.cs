@@ -51,11 +51,10 @@ namespace ObroVik.Extensions
 		{
 			if (dc != IntPtr.Zero)		
 			{
-				WindowsAPI.SelectObject(dc, IntPtr.Zero);
-				if (bitmap != IntPtr.Zero) WindowsAPI.DeleteObject(bitmap);
-				bitmap	=	IntPtr.Zero;
 				WindowsAPI.DeleteDC(dc);
 				dc		=	IntPtr.Zero;
+				if (bitmap != IntPtr.Zero) WindowsAPI.DeleteObject(bitmap);
+				bitmap	=	IntPtr.Zero;
 			}
 		}
 
