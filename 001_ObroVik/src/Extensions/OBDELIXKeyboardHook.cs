@@ -47,6 +47,7 @@ namespace ObroVik.Extensions {
     public OBDELIXKeyboardHook(IntPtr HandleWindowOfThread) {
       uint processIDHandle;
       int threadHandle = (int)WindowsAPI.GetWindowThreadProcessId(HandleWindowOfThread, out processIDHandle);
+      this.ObdelixKeyEventPtr = Marshal.AllocHGlobal(Marshal.SizeOf(this.obdelixKeyEvent));
       this.CallbackDelegate = new WindowsAPI.HookProc(this.CallbackFunction);
       this.HookHandle = WindowsAPI.SetWindowsHookEx(WindowsAPI.HookType.WH_KEYBOARD, this.CallbackDelegate, IntPtr.Zero, threadHandle);
     }
