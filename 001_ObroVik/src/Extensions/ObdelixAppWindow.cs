@@ -456,7 +456,7 @@ namespace ObroVik.Extensions
                             // Pack of function address
                             try
                             {
-                                IntPtr wParamNew = Marshal.AllocHGlobal(Marshal.SizeOf(IntPtr.Size));
+                                IntPtr wParamNew = Marshal.AllocHGlobal(IntPtr.Size);
                                 Marshal.WriteIntPtr(wParamNew, NewWindowProc);
                                 //	Here we need be sure that nobody else would intersect
                                 if (OBDELIXWindowMessage.msgResult !=
@@ -503,21 +503,21 @@ namespace ObroVik.Extensions
                     }
                     else if (uMsg == (int)SubclassMessages.msgDelProc)
                     {
-                        int curHandle = Marshal.ReadInt32(wParam);
-                        if ((int)OldWindowProc == curHandle)
+                        IntPtr curHandle = Marshal.ReadIntPtr(wParam);
+                        if (OldWindowProc == curHandle)
                         {
-                            int newHandle = Marshal.ReadInt32(lParam);
-                            OldWindowProc = (IntPtr)newHandle;
+                            IntPtr newHandle = Marshal.ReadIntPtr(lParam);
+                            OldWindowProc = newHandle;
                             return OBDELIXWindowMessage.msgResult;
                         }
                     }
                     else if (uMsg == (int)SubclassMessages.msgSetNewProc)
                     {
-                        int curHandle = Marshal.ReadInt32(wParam);
-                        if ((int)OldWindowProc == curHandle)
+                        IntPtr curHandle = Marshal.ReadIntPtr(wParam);
+                        if (OldWindowProc == curHandle)
                         {
-                            int newHandle = Marshal.ReadInt32(lParam);
-                            OldWindowProc = (IntPtr)newHandle;
+                            IntPtr newHandle = Marshal.ReadIntPtr(lParam);
+                            OldWindowProc = newHandle;
                             return OBDELIXWindowMessage.msgResult;
                         }
                     }
