@@ -167,7 +167,7 @@ namespace ObroVik.Extensions
 						break;
 					case OBDELIXWindowLayout.Client:
 						lrParam.Left += PaneSize.Width;
-						lrParam.Top += PaneSize.Width;
+						lrParam.Top += PaneSize.Height;
 						break;
 				}
 				Marshal.StructureToPtr(lrParam, lParam, false);
