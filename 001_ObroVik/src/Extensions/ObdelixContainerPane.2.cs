@@ -564,7 +564,7 @@ internal class ObdelixContainerPaneOL : ObdelixContainerPane
 
   internal override void UpdateAppScrollBar() 
   {
-    int ScrollBarSize = (int)(17 * Math.Round(DPIratio));
+    int ScrollBarSize = (int)Math.Round(17 * DPIratio);
     IntPtr childHandle = IntPtr.Zero;
     IntPtr vHandle = IntPtr.Zero;
     IntPtr hHandle = IntPtr.Zero;
