@@ -194,6 +194,8 @@ namespace ObroVik.Extensions
 							else
 								tempFormHandle = fObdelixControl.ObdelixHandle;
 						}
+						else
+							tempFormHandle = IntPtr.Zero;
 					}
 				}
 			}
@@ -956,7 +958,7 @@ namespace ObroVik.Extensions
 							}
 							ScreenPos.cx += (framePaneOffset.Left + framePaneOffset.Right);
 							ScreenPos.x = fAppWindow.MainPos.x + fAppWindow.MainPos.cx - ScreenPos.cx;
-							fAppWindow.ScreenPos.cx -= ScreenPos.cx;
+							fAppWindow.ScreenPos.cx -= ScreenPos.cx * System.Convert.ToByte(!IsReSized);
 							break;
 
 						case OBDELIXWindowLayout.Top:
@@ -1288,7 +1290,8 @@ namespace ObroVik.Extensions
 					null, 
 					innerData, 
 					null);
-				tmpParams.DataObject = Marshal.GetIUnknownForObject(dataObject);
+				IntPtr pDataObject = Marshal.GetIUnknownForObject(dataObject);
+				tmpParams.DataObject = pDataObject;
 				tmpParams.Effect = (int)DragDropEffects.Move;
 				e.Effect = DragDropEffects.Move; 
 				tmpParams.Expand = false; 
@@ -1318,8 +1321,8 @@ namespace ObroVik.Extensions
 						Marshal.FreeHGlobal(buffer);
 					}
 				}
-				if(dataObject != null)
-					Marshal.ReleaseComObject(dataObject);
+				if(pDataObject != IntPtr.Zero)
+					Marshal.Release(pDataObject);
 			}
 		}
 
