@@ -24,7 +24,7 @@ namespace ObroVik.Extensions
 			{
 				ObdelixFormParam[] Params = new ObdelixFormParam[count];
 				Int32 size = Marshal.SizeOf(typeof(ObdelixFormParam));
-				Int32 basePtr = (Int32)ptrArray;
+				Int64 basePtr = (Int64)ptrArray;
 				IntPtr ptrCurrent;
 
 				for (Int32 pos = 0; pos < count; pos++)
@@ -48,7 +48,7 @@ namespace ObroVik.Extensions
 			{
 				formParams.Clear();
 				Int32 size = Marshal.SizeOf(typeof(ObdelixFormParam));
-				Int32 basePtr = (Int32)ptrArray;
+				Int64 basePtr = (Int64)ptrArray;
 				IntPtr ptrCurrent;
 				ObdelixFormParam Param;
 
@@ -72,7 +72,7 @@ namespace ObroVik.Extensions
 			ObdelixFormParam Param;
 			IntPtr ptr;
 			Int32 size = Marshal.SizeOf(typeof(ObdelixFormParam));
-			Int32 basePtr = (Int32)ptrArray;
+			Int64 basePtr = (Int64)ptrArray;
 			for (Int32 pos = 0; pos < array.Length; pos++)
 			{
 				ptr = (IntPtr)(basePtr + pos * size);
@@ -85,7 +85,7 @@ namespace ObroVik.Extensions
 		{
 			IntPtr curPtr;
 			Int32 size = Marshal.SizeOf(typeof(ObdelixDragItemParams));
-			Int32 basePtr = (Int32)ptrArray;
+			Int64 basePtr = (Int64)ptrArray;
 			for (Int32 pos = 0; pos < array.Count; pos++)
 			{
 				curPtr = (IntPtr)(basePtr + pos * size);
@@ -104,7 +104,7 @@ namespace ObroVik.Extensions
 			ObdelixContainerForm Param;
 			IntPtr ptr;
 			Int32 size = Marshal.SizeOf(typeof(ObdelixFormParam));
-			Int32 basePtr = (Int32)ptrArray;
+			Int64 basePtr = (Int64)ptrArray;
 			for (Int32 pos = 0; pos < array.Count; pos++)
 			{
 				ptr = (IntPtr)(basePtr + pos * size);
