@@ -254,7 +254,7 @@ namespace ObroVik.Extensions
 			{
 				Owner.EndUpdate();
 			}
-			return false;
+			return result;
 		}
 
 		internal void ResetState(ObdelixTaskPaneButtonState AState, ObdelixPanePart current)
