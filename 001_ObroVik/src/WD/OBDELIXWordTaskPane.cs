@@ -529,9 +529,8 @@ namespace ObroVik.WD
 			int low = WindowsAPI.LOWORD(wParam.ToInt32());
 			if (low == 2)
 			{
-				int hight = WindowsAPI.HIWORD(wParam.ToInt32());
                 AppWindowProperty prop = this.fAppWindowProperty;
-				if (prop.WindowHandle == new IntPtr(hight))
+				if (prop.WindowHandle == lParam)
 				{
 					if (manager != null) manager.DoHideFormWhenWindowIsDestroyed(prop.HostHandle, hwnd);
 				}
