@@ -699,7 +699,7 @@ public sealed class OBDELIXWordTaskPanesManager : Component {
 	
 	internal Boolean ShowWindowsInTaskbar {
 		get {
-			return showWindowsInTaskbar;
+			return showWindowsInTaskbarFlag;
 		}
 	}
 
