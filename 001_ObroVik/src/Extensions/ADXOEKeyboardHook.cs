@@ -66,22 +66,22 @@ namespace ObroVik.Extensions
 
                     if (Key == Keys.Menu)
                     {
-                            SendKeyToHandle(fParent.LoseFocusHandle, wParam.ToInt32(), lParam.ToInt32());
+                            SendKeyToHandle(fParent.LoseFocusHandle, wParam.ToInt32(), unchecked((int)lParam.ToInt64()));
                             lockMessage	=	true;
                     }
                     else
                     {
                         if (lNeddCheck)
                         {
-                            lockMessage		=	PreProcessCustomKey(wParam.ToInt32(), lParam.ToInt32(), lMenuKey);
-                            if (!lockMessage && !fParent.HookAlreadyExists)		SendKeyToHandle(fParent.LoseFocusHandle, wParam.ToInt32(), lParam.ToInt32());
+                            lockMessage		=	PreProcessCustomKey(wParam.ToInt32(), unchecked((int)lParam.ToInt64()), lMenuKey);
+                            if (!lockMessage && !fParent.HookAlreadyExists)		SendKeyToHandle(fParent.LoseFocusHandle, wParam.ToInt32(), unchecked((int)lParam.ToInt64()));
                         }
                     
                         if (!lockMessage)
                         {	
                             if (fParent.MenuActive)
                             {
-                                SendKeyToHandle(fParent.LoseFocusHandle, wParam.ToInt32(), lParam.ToInt32());
+                                SendKeyToHandle(fParent.LoseFocusHandle, wParam.ToInt32(), unchecked((int)lParam.ToInt64()));
                                 lockMessage	=	true;
                             }
                             else
@@ -89,16 +89,16 @@ namespace ObroVik.Extensions
                                 if (Utils.IsWebBrowser(WindowsAPI.GetFocus()))
                                 {
                                     if ((Key == Keys.Tab) || (Key == Keys.Escape))
-                                        lockMessage		=	PreProcessCustomKey(wParam.ToInt32(), lParam.ToInt32(), lMenuKey);
+                                        lockMessage		=	PreProcessCustomKey(wParam.ToInt32(), unchecked((int)lParam.ToInt64()), lMenuKey);
                                     else
-                                        lockMessage		=	ProcessKeyAction(wParam.ToInt32(), lParam.ToInt32());
+                                        lockMessage		=	ProcessKeyAction(wParam.ToInt32(), unchecked((int)lParam.ToInt64()));
                                 }
                                 else
                                 {
                                     if (Key == Keys.Tab)
-                                        lockMessage		=	PreProcessCustomKey(wParam.ToInt32(), lParam.ToInt32(), lMenuKey);
+                                        lockMessage		=	PreProcessCustomKey(wParam.ToInt32(), unchecked((int)lParam.ToInt64()), lMenuKey);
                                     else
-                                        lockMessage		=	ProcessKeyAction(wParam.ToInt32(), lParam.ToInt32());
+                                        lockMessage		=	ProcessKeyAction(wParam.ToInt32(), unchecked((int)lParam.ToInt64()));
                                 }
                             }
                         }

@@ -73,13 +73,13 @@ namespace ObroVik.Extensions
 
                     if ((lNeddCheck || lNedCheck2) && (FormHandle != IntPtr.Zero) )
                     {
-                        lockMessage = PreProcessCustomKey(wParam.ToInt32(), lParam.ToInt32(), lMenuKey);
+                        lockMessage = PreProcessCustomKey(wParam.ToInt32(), unchecked((int)lParam.ToInt64()), lMenuKey);
                     }
                     if (!lockMessage)
                     {
                         if (Key == Keys.Tab)
                         {
-                            lockMessage		=	PreProcessCustomKey(wParam.ToInt32(), lParam.ToInt32(), lMenuKey);							
+                            lockMessage		=	PreProcessCustomKey(wParam.ToInt32(), unchecked((int)lParam.ToInt64()), lMenuKey);							
                         }
                     }
                 }

@@ -51,13 +51,13 @@ namespace ObroVik.Extensions
 					bool isAlphaKeys = (ak >= Keys.D0 && ak <= Keys.Z) && isAltOnly;
 					if ((isKeyModifier || isFxKeys || isAlphaKeys) && (FormHandle != IntPtr.Zero))
 					{
-						lockMessage = PreProcessCustomKey((int)wParam, (int)lParam, isAlt);
+						lockMessage = PreProcessCustomKey((int)wParam, unchecked((int)lParam.ToInt64()), isAlt);
 					}
 					if (!lockMessage)
 					{
 						if (ak == Keys.Tab)
 						{
-							lockMessage = PreProcessCustomKey((int)wParam, (int)lParam, isAlt);
+							lockMessage = PreProcessCustomKey((int)wParam, unchecked((int)lParam.ToInt64()), isAlt);
 						}
 					}
 				}

@@ -63,9 +63,9 @@ namespace ObroVik.Extensions
 							if ((isKeyModifier || isFxKeys) && (FormHandle != IntPtr.Zero))
 							{
 								if (Array.IndexOf(SearchArrow, ak) >= 0 && isAltOnly)
-									lockMessage = ProcessKeyAction((int)wParam, (int)lParam);
+									lockMessage = ProcessKeyAction((int)wParam, unchecked((int)lParam.ToInt64()));
 								else
-									lockMessage = PreProcessCustomKey((int)wParam, (int)lParam, isAlt);
+									lockMessage = PreProcessCustomKey((int)wParam, unchecked((int)lParam.ToInt64()), isAlt);
 							}
 							if (!lockMessage && !isAlphaKeys)
 							{
@@ -76,7 +76,7 @@ namespace ObroVik.Extensions
 									obdelixKeyEvent.Shift = isShift;
 									obdelixKeyEvent.KeyCode = ak;
 									obdelixKeyEvent.State = AuditKeys[ak].State;
-									obdelixKeyEvent.KeyValue = (int)lParam;
+									obdelixKeyEvent.KeyValue = unchecked((int)lParam.ToInt64());
 									keyFilterAction = GetKeyFilterAction();
 								}
 
@@ -87,16 +87,16 @@ namespace ObroVik.Extensions
 										{
 											if (ak == Keys.Delete || ak == Keys.Tab)
 											{
-												lockMessage = PreProcessCustomKey((int)wParam, (int)lParam, isAlt);
+												lockMessage = PreProcessCustomKey((int)wParam, unchecked((int)lParam.ToInt64()), isAlt);
 											}
 											else
 											{
 												if ((ak == Keys.C || ak == Keys.V || ak == Keys.X) && isCtrl || (ak == Keys.Insert) && (isCtrl || isShift))
 												{
-													PreProcessCustomKey((int)wParam, (int)lParam, isAlt);
+													PreProcessCustomKey((int)wParam, unchecked((int)lParam.ToInt64()), isAlt);
 												}
 												else
-													ProcessKeyAction((int)wParam, (int)lParam);
+													ProcessKeyAction((int)wParam, unchecked((int)lParam.ToInt64()));
 											}
 											lockMessage = (FormHandle != IntPtr.Zero) ? true : false;
 										}
@@ -104,10 +104,10 @@ namespace ObroVik.Extensions
 										{
 											if (ak == Keys.Tab)
 											{
-												lockMessage = PreProcessCustomKey((int)wParam, (int)lParam, isAlt);
+												lockMessage = PreProcessCustomKey((int)wParam, unchecked((int)lParam.ToInt64()), isAlt);
 											}
 											else if (ak != Keys.ControlKey && ak != Keys.ShiftKey)
-												lockMessage = ProcessKeyAction((int)wParam, (int)lParam);
+												lockMessage = ProcessKeyAction((int)wParam, unchecked((int)lParam.ToInt64()));
 										}
 										break;
 									case OBDELIXKeyFilterAction.SendToHostApplication:
