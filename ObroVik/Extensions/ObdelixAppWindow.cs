@@ -21,10 +21,10 @@ namespace ObroVik.Extensions
         internal WindowsAPI.WINDOWPOS MainPos = new WindowsAPI.WINDOWPOS();
         internal WindowsAPI.WINDOWPOS ScreenPos = new WindowsAPI.WINDOWPOS();
         internal WindowsAPI.WINDOWPOS OldScreenPos = new WindowsAPI.WINDOWPOS();
-        internal bool WindowUnicode = true; // UXP58508
+        internal bool WindowUnicode = true;
         public bool GettingAddress = false;
 
-        // OL2007 UXP58508
+        // OL2007
         private AppWindowMessageHandler negotiateWindowMessage = null;
         internal event AppWindowMessageHandler OnNegotiateWindowMessage
         {
@@ -50,7 +50,7 @@ namespace ObroVik.Extensions
             {
                 fHandle = value;
                 Parent = WindowsAPI.GetParent(fHandle);
-                // OL2007 UXP58508
+                // OL2007
                 WindowUnicode = WindowsAPI.IsWindowUnicode(fHandle);
             }
         }
@@ -184,7 +184,7 @@ namespace ObroVik.Extensions
                                 if ((int)WindowsAPI.CallWindowProc(OldWindowProc, hwnd,
                                     (int)SubclassMessages.msgExists, IntPtr.Zero, IntPtr.Zero) != OBDELIXWindowMessage.msgResult)
                                     WindowsAPI.CallWindowProc(OldWindowProc, hwnd,
-                                        (int)SubclassMessages.msgWMISetPos, IntPtr.Zero, screenPos); // UXP58508
+                                        (int)SubclassMessages.msgWMISetPos, IntPtr.Zero, screenPos);
                             }
                             finally { Marshal.FreeHGlobal(screenPos); }
                             return result;
@@ -193,12 +193,12 @@ namespace ObroVik.Extensions
                         bool hasHide = (windowPos.flags & SWP_HIDEWINDOW) > 0;
                         if (ObdelixAppWindowBehaviour.Singleton != null) // Client
                         {
-                            // Implementation of SHOW_WHEN_WINDOWPOSCHANGING is for UXP56238
+                            // Implementation of SHOW_WHEN_WINDOWPOSCHANGING
                             if (hasPos)
                             {
                                 ObdelixAppWindowBehaviour.Singleton.SHOW_WHEN_WINDOWPOSCHANGING(this);
                             }
-                            // Implementation of HIDE_WHEN_WINDOWPOSCHANGING is for UXP78860
+                            // Implementation of HIDE_WHEN_WINDOWPOSCHANGING
                             if (hasHide)
                             {
                                 ObdelixAppWindowBehaviour.Singleton.HIDE_WHEN_WINDOWPOSCHANGING(this);
@@ -431,7 +431,7 @@ namespace ObroVik.Extensions
                             }
                         }
                     }
-                        // UXP58508 >>> OL2007
+                        // >>> OL2007
                     else if (uMsg == (int)SubclassMessages.msgSetLatestProc)
                     {	// wParam - New, lParam - Old
                         if (fOwner.ObdelixLayout != OBDELIXWindowLayout.Client)
@@ -538,7 +538,7 @@ namespace ObroVik.Extensions
 
         public void ObdelixRefresh()
         {
-            // Do not delete this code!!!! - is for UXP 56238
+            // Do not delete this code!!!!
             using (LogIndent ilog = new LogIndent("ObdelixRefresh"))
                 try
                 {
@@ -582,7 +582,7 @@ namespace ObroVik.Extensions
                             if ((int)fOwner.fEmulateWindow > 0)
                             {
                                 IntPtr curScreenPos = ObdelixMarshal.NewPtr(MainPos);
-                                WindowsAPI.SendMessage(Handle, (int)SubclassMessages.msgWMISetPos, IntPtr.Zero, curScreenPos); // UXP58508
+                                WindowsAPI.SendMessage(Handle, (int)SubclassMessages.msgWMISetPos, IntPtr.Zero, curScreenPos);
                                 Marshal.FreeHGlobal(curScreenPos);
                             }
                         }
@@ -600,7 +600,7 @@ namespace ObroVik.Extensions
         {
             int currentStyle = (int)WindowsAPI.GetWindowLongCheckUnicode(Handle, WindowsAPI.GWL_STYLE);
             clipStyles = (WindowsAPI.WindowStyles)((uint)currentStyle &
-                ((uint)WindowsAPI.WindowStyles.WS_CLIPSIBLINGS | (uint)WindowsAPI.WindowStyles.WS_CLIPCHILDREN)); // UXP58508
+                ((uint)WindowsAPI.WindowStyles.WS_CLIPSIBLINGS | (uint)WindowsAPI.WindowStyles.WS_CLIPCHILDREN));
             WindowsAPI.SetWinAPIProperty(fHandle, WindowsAPI.WindowStyles.WS_CLIPSIBLINGS |
                 WindowsAPI.WindowStyles.WS_CLIPCHILDREN);
         }

@@ -1,4 +1,4 @@
-' The marks' jobs: insert (frmFLAss "Einfügen"), edit and remove, their checks and rules, and the mended Dicke slip.
+' The marks' jobs: insert (frmFLAss "Einfügen"), edit and remove, their checks and rules, and the Dicke lists' saved index.
 Imports System.Windows.Forms
 Imports ComponentFactory.Krypton.Toolkit
 Imports Microsoft.Office.Core
@@ -225,7 +225,7 @@ Public Class MarkTests
         End Try
     End Sub
 
-    ''' <summary>Slip mended: the Dicke lists save their index, which is what the dialog's Load reads back (SelectedIndex = Val(setting)).</summary>
+    ''' <summary>The Dicke lists save their index, which is what the dialog's Load reads back (SelectedIndex = Val(setting)).</summary>
     <Fact>
     Public Sub DickeChoiceIsSavedAsTheIndexLoadReads()
         TestHost.ResetSettings()
