@@ -35,7 +35,7 @@ Public Class frmInpBoxEx
         If cbCheckbox.Visible = True Then
             ' The flag is added only when the checkbox is shown, so "abc" checked gives "abc|1".
             ' Typed text may itself contain "|", so split at the last one.
-            strValue = strValue & "|" & IIf(CBool(cbCheckbox.Checked) = True, "1", "0")
+            strValue = strValue & "|" & IIf(cbCheckbox.Checked = True, "1", "0")
         End If
 
         'Wert der InputBox merken, anschließend Form verbergen

@@ -54,7 +54,7 @@ namespace ObroVik.Extensions
     {
       set 
       {
-        if ((IntPtr)fHostHandle != value) 
+        if (fHostHandle != value) 
         {
           RemoveExplorerItems();
           fHostHandle = value;

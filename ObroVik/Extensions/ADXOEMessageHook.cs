@@ -45,8 +45,8 @@ namespace ObroVik.Extensions
         switch(msg.message) 
         {
           case WindowsAPI.WM_ACTIVATE:
-            int WALO = (((IntPtr)msg.wParam).ToInt32() & 0xFFFF);
-            int IsMin = (((IntPtr)msg.wParam).ToInt32() >> 16);
+            int WALO = (msg.wParam.ToInt32() & 0xFFFF);
+            int IsMin = (msg.wParam.ToInt32() >> 16);
             if (WALO != (int)WindowsAPI.WindowActivationFlags.WA_INACTIVE && IsMin == 0) 
             {
               string className = WindowsAPI.GetClassName(msg.hWnd) ;
@@ -71,12 +71,12 @@ namespace ObroVik.Extensions
           case WindowsAPI.WM_SHOWWINDOW:
             if (!Parent.HookAlreadyExists)
             {
-              windowShow = (((IntPtr)msg.wParam).ToInt32() == 1);
+              windowShow = (msg.wParam.ToInt32() == 1);
               Parent.AuditWindowList.UpdateVisible(msg.hWnd, windowShow);
             }
             break;
           case MenuStateMessage:
-            if (WindowsAPI.GetClassName(msg.hWnd) == "ToolbarWindow32") fParent.MenuActive = (((IntPtr)msg.wParam).ToInt32() == 1);
+            if (WindowsAPI.GetClassName(msg.hWnd) == "ToolbarWindow32") fParent.MenuActive = (msg.wParam.ToInt32() == 1);
             break;
           case WindowsAPI.WM_CREATE:
             if (!Parent.HookAlreadyExists) 

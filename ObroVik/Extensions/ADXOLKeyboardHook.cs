@@ -39,7 +39,7 @@ namespace ObroVik.Extensions
       m.HWnd = focusHandle;
       m.LParam = lParam;
       m.WParam = wParam;
-      m.Msg = (int)WindowsAPI.WM_KEYDOWN;
+      m.Msg = WindowsAPI.WM_KEYDOWN;
       m.Result = IntPtr.Zero;
 
       Control webBrowser = Utils.GetWebBrowserFromChildHandle(focusHandle);

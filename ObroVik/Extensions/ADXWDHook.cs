@@ -155,9 +155,9 @@ namespace ObroVik.Extensions
 								}
 								else
 								{
-									if(WindowsAPI.GetClassName((IntPtr)msg.wParam) == "NetUIHWND")
+									if(WindowsAPI.GetClassName(msg.wParam) == "NetUIHWND")
 									{
-										ClassName = WindowsAPI.GetClassName(WindowsAPI.GetParent((IntPtr)msg.wParam));
+										ClassName = WindowsAPI.GetClassName(WindowsAPI.GetParent(msg.wParam));
 										if(ClassName == "NUIPane")
 										{
 											fParent.MenuActive = true;
@@ -166,7 +166,7 @@ namespace ObroVik.Extensions
                                     }
 								}
 							}
-							if (!Utils.IsObdelixFormHandle((IntPtr)msg.wParam, ref Form))
+							if (!Utils.IsObdelixFormHandle(msg.wParam, ref Form))
 								fParent.ActiveFormHandle = IntPtr.Zero;
 							else fParent.ActiveFormHandle = Form;
 							break;

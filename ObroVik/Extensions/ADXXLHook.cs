@@ -267,9 +267,9 @@ namespace ObroVik.Extensions
 								}
 								else
 								{
-									if(WindowsAPI.GetClassName((IntPtr)msg.wParam) == "NetUIHWND")
+									if(WindowsAPI.GetClassName(msg.wParam) == "NetUIHWND")
 									{
-										sClassName = WindowsAPI.GetClassName(WindowsAPI.GetParent((IntPtr)msg.wParam));
+										sClassName = WindowsAPI.GetClassName(WindowsAPI.GetParent(msg.wParam));
 										if(sClassName == "NUIPane")
 										{
 											fParent.MenuActive = true;
@@ -278,10 +278,10 @@ namespace ObroVik.Extensions
 									}
 								}
 							}
-							if (!Utils.IsObdelixFormHandle((IntPtr)msg.wParam, ref Form))
+							if (!Utils.IsObdelixFormHandle(msg.wParam, ref Form))
 								fParent.ActiveFormHandle = IntPtr.Zero;
 							else fParent.ActiveFormHandle = Form;
-							string sClassNameW = WindowsAPI.GetClassName((IntPtr)msg.wParam);
+							string sClassNameW = WindowsAPI.GetClassName(msg.wParam);
 							sClassName = WindowsAPI.GetClassName(msg.hWnd);
 							if(fEditMode)
 							{

@@ -19,7 +19,7 @@ namespace ObroVik.Extensions {
         return this.fActiveFormHandle;
       }
       set {
-        if ((IntPtr)this.fActiveFormHandle != value) {
+        if (this.fActiveFormHandle != value) {
           if ((int)this.fActiveFormHandle > 0) {
             this.DoFocused(this.fActiveFormHandle, false);
             if ((int)value > 0)

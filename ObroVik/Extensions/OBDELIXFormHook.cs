@@ -120,7 +120,7 @@ namespace ObroVik.Extensions {
       try {
         if (code == WindowsAPI.HC_ACTION) {
           WindowsAPI.CWPSTRUCT cwps = (WindowsAPI.CWPSTRUCT)System.Runtime.InteropServices.Marshal.PtrToStructure(lParam, typeof(WindowsAPI.CWPSTRUCT));
-          switch ((int)cwps.message) {
+          switch (cwps.message) {
             case 0x001C:	// WM_ACTIVATEAPP
               if (cwps.wParam == IntPtr.Zero) this.Parent.ContainerHideFloating();
               break;

@@ -689,7 +689,7 @@ namespace ObroVik.Extensions
 
         internal void RestoreWndProc()
         {
-            bool curProcEqual = (IntPtr)WindowsAPI.GetWindowLongCheckUnicode(Handle, WindowsAPI.GWL_WNDPROC) == NewWindowProc;
+            bool curProcEqual = WindowsAPI.GetWindowLongCheckUnicode(Handle, WindowsAPI.GWL_WNDPROC) == NewWindowProc;
             if (!curProcEqual)
             {
                 curProcEqual = SubclassMessages.msgRemovingWndProc.SendMessage(Handle, OldWindowProc, NewWindowProc) != (IntPtr)1;
@@ -709,7 +709,7 @@ namespace ObroVik.Extensions
 
         public bool CurrentProcEqualMyNewProc()
         {
-            return (IntPtr)WindowsAPI.GetWindowLongCheckUnicode(Handle, WindowsAPI.GWL_WNDPROC) == NewWindowProc;
+            return WindowsAPI.GetWindowLongCheckUnicode(Handle, WindowsAPI.GWL_WNDPROC) == NewWindowProc;
         }
 
         public void RestoreOldWindowProc()

@@ -265,10 +265,10 @@ namespace ObroVik.Extensions
 							WindowsAPI.WindowPosToRect(lrParam, ref OldAppClientRect);
 							if (! WindowsAPI.EqualRect(ref fPreviewAreaRect, ref OldAppClientRect))
 							{
-								lrParam.x = (int)(lrParam.x + MNV_ClientRect.Left);
-								lrParam.y = (int)(lrParam.y + MNV_ClientRect.Top);
-								lrParam.cx = (int)(lrParam.cx - (MNV_ClientRect.Left + MNV_ClientRect.Right));
-								lrParam.cy = (int)(lrParam.cy - (MNV_ClientRect.Top + MNV_ClientRect.Bottom));
+								lrParam.x = lrParam.x + MNV_ClientRect.Left;
+								lrParam.y = lrParam.y + MNV_ClientRect.Top;
+								lrParam.cx = lrParam.cx - (MNV_ClientRect.Left + MNV_ClientRect.Right);
+								lrParam.cy = lrParam.cy - (MNV_ClientRect.Top + MNV_ClientRect.Bottom);
 								WindowsAPI.WindowPosToRect(lrParam, ref fPreviewAreaRect);
 								fFullClientAreaRect = OldAppClientRect;
 							}
@@ -318,10 +318,10 @@ namespace ObroVik.Extensions
 							WindowsAPI.OffsetRect(ref this.fFullClientAreaRect, -ScreenRect.Left, -ScreenRect.Top);
 						}
 						ScreenRect = this.fFullClientAreaRect;
-						ScreenRect.Left = (int)(ScreenRect.Left + NullRect.Left);
-						ScreenRect.Top = (int)(ScreenRect.Top + NullRect.Top);
-						ScreenRect.Right = (int)(ScreenRect.Right - NullRect.Right);
-						ScreenRect.Bottom = (int)(ScreenRect.Bottom - NullRect.Bottom);
+						ScreenRect.Left = ScreenRect.Left + NullRect.Left;
+						ScreenRect.Top = ScreenRect.Top + NullRect.Top;
+						ScreenRect.Right = ScreenRect.Right - NullRect.Right;
+						ScreenRect.Bottom = ScreenRect.Bottom - NullRect.Bottom;
 						fSizing = true;
 						WindowsAPI.SetWindowPosAndRestoreStyle(fAppHandle, IntPtr.Zero, ScreenRect.Left, ScreenRect.Top, ScreenRect.Right - ScreenRect.Left, ScreenRect.Bottom - ScreenRect.Top, SWP_NOZORDER | SWP_NOACTIVATE);
 						IntPtr hWndParent = WindowsAPI.GetParent(fAppHandle);

@@ -229,7 +229,7 @@ namespace ObroVik.Extensions
 				try
 				{
 					Marshal.StructureToPtr(param, wp, false);
-					if ((int)(IntPtr)SubclassMessages.msgSetRegionParam.SendMessage(RegionHandle, wp, (IntPtr)(int)layout) == 77)
+					if ((int)SubclassMessages.msgSetRegionParam.SendMessage(RegionHandle, wp, (IntPtr)(int)layout) == 77)
 						rslt = true;
 				}
 				finally

@@ -404,7 +404,7 @@ namespace ObroVik.Extensions {
 			if (PixelsPerInch == PixelsPerInchNormal) 
 				return DPIratio;
 
-			DPIratio = Convert.ToDouble(((Double)PixelsPerInch / PixelsPerInchNormal));
+			DPIratio = (Double)PixelsPerInch / PixelsPerInchNormal;
 			if (DPIratio < 1) DPIratio = 1;
 
 			return DPIratio;

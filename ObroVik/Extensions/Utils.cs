@@ -207,7 +207,7 @@ namespace ObroVik.Extensions
                 {
                     if (NextWnd != AHandle)
                     {
-                        int tmp = (int)(IntPtr)SubclassMessages.msgNegotiateWindowPane.SendMessage(NextWnd, (IntPtr)(int)7, RectPointer);
+                        int tmp = (int)SubclassMessages.msgNegotiateWindowPane.SendMessage(NextWnd, (IntPtr)(int)7, RectPointer);
                         Rect = (WindowsAPI.RECT)Marshal.PtrToStructure(RectPointer, typeof(WindowsAPI.RECT));
                         if ((tmp == Utils.obdelixMessageResult) || !WindowsAPI.IsRectEmpty(ref Rect))
                         {

@@ -447,7 +447,7 @@ public sealed class OBDELIXWordTaskPanesManager : Component {
 	
 	internal void DoWindowActivate(WordContextArgs Context) {
 		Boolean ForceUpdate = false;
-		if (this.lastProcessedContextWindow != (IntPtr)Context.HostHandle) {
+		if (this.lastProcessedContextWindow != Context.HostHandle) {
 			if (this.lastProcessedContextWindow != IntPtr.Zero) {
 				ForceUpdate = true;
 			}

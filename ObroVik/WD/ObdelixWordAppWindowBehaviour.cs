@@ -38,7 +38,7 @@ namespace ObroVik.WD
         AppWindowProperty awp = appWindow.Owner.fAppWindowProperty;
         int windowCount = OBDELIXWordTaskPanesManager.Singleton.WordApplication.WindowsCount;
         if (windowCount > 1 && 
-          (IntPtr)awp.WindowHandle == WindowsAPI.GetParent((IntPtr)lp))
+          awp.WindowHandle == WindowsAPI.GetParent((IntPtr)lp))
         {
           HideAllFormsInAllAddins(awp.WindowHandle);
         }

@@ -115,7 +115,7 @@ namespace ObroVik.WD
 
     protected void DoWindowDeactivate(object doc, object wn)
     {
-      IntPtr wnd = (IntPtr)WindowsAPI.GetActiveWindow(Globals.WordWindowClassName);
+      IntPtr wnd = WindowsAPI.GetActiveWindow(Globals.WordWindowClassName);
       string status = string.Format(" APIActiveWindow = {0:X};", (int)wnd);
       status += string.Format("APICaption = {0}", WindowsAPI.GetWindowText(wnd));
       using (WindowWrapper WindowDeactivate = new WindowWrapper(wn, false, false))

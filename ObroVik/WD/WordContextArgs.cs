@@ -83,7 +83,7 @@ namespace ObroVik.WD
 
     private void SetHostHandleFromActiveWindow()
     {
-      hostHandle = (IntPtr)WindowsAPI.GetActiveWindow(Globals.WordWindowClassName);
+      hostHandle = WindowsAPI.GetActiveWindow(Globals.WordWindowClassName);
       Log.AddMessage(string.Format("SetHostHandleFromActiveWindow 1: {0:X}",
         (int)hostHandle));
     }
