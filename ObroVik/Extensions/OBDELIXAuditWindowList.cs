@@ -23,8 +23,7 @@ namespace ObroVik.Extensions
     #region AddItem
     public int AddItem(IntPtr AuditHostHandle, ObdelixItemType ItemType, string ClassPath) 
     {
-      int index = Add(new OBDELIXAuditWindow(AuditHostHandle, ItemType, ClassPath));
-      return index;
+      return Add(new OBDELIXAuditWindow(AuditHostHandle, ItemType, ClassPath));
     }
     #endregion
 

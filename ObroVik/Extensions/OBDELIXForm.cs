@@ -2058,8 +2058,7 @@ namespace ObroVik.Extensions
                         }
                         else
                         {
-                            WindowsAPI.WINDOWPOS FloatingPos = new WindowsAPI.WINDOWPOS();
-                            FloatingPos = (WindowsAPI.WINDOWPOS) Marshal.PtrToStructure(m.LParam, typeof(
+                            WindowsAPI.WINDOWPOS FloatingPos = (WindowsAPI.WINDOWPOS) Marshal.PtrToStructure(m.LParam, typeof(
                                 WindowsAPI.WINDOWPOS));
                             ShowFloating(m.WParam, FloatingPos);
                             m.Result = (IntPtr) WindowsAPI.SUCCESSCODE;
@@ -2074,8 +2073,7 @@ namespace ObroVik.Extensions
                     }
                     else if (m.Msg == (int) SubclassMessages.msgSetFloatingPos)
                     {
-                        WindowsAPI.WINDOWPOS FloatingPos = new WindowsAPI.WINDOWPOS();
-                        FloatingPos = (WindowsAPI.WINDOWPOS) Marshal.PtrToStructure(m.LParam, typeof(
+                        WindowsAPI.WINDOWPOS FloatingPos = (WindowsAPI.WINDOWPOS) Marshal.PtrToStructure(m.LParam, typeof(
                             WindowsAPI.WINDOWPOS));
                         SetFloatingPos(FloatingPos);
                         m.Result = (IntPtr) WindowsAPI.SUCCESSCODE;
@@ -2104,8 +2102,7 @@ namespace ObroVik.Extensions
                                 }
                                 break;
                             case ObdelixCommand.obdelixEmulateKey:
-                                Message msg = new Message();
-                                msg =
+                                Message msg =
                                     (Message)
                                     Marshal.PtrToStructure(m.LParam, typeof (Message));
                                 if (ascendControl != null)
@@ -2161,8 +2158,7 @@ namespace ObroVik.Extensions
                         {
                             base.WndProc(ref m);
 
-                            WindowsAPI.NCCalcSizePARAM param = new WindowsAPI.NCCalcSizePARAM();
-                            param = (WindowsAPI.NCCalcSizePARAM)Marshal.PtrToStructure(m.LParam,
+                            WindowsAPI.NCCalcSizePARAM param = (WindowsAPI.NCCalcSizePARAM)Marshal.PtrToStructure(m.LParam,
                                 typeof(WindowsAPI.NCCalcSizePARAM));
 
                             int size = BorderSize;

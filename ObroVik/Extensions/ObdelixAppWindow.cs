@@ -307,9 +307,7 @@ namespace ObroVik.Extensions
                     }
                     else if (uMsg == (int)SubclassMessages.msgSetContainer)
                     {
-                        ObdelixFormParam containerParam = new ObdelixFormParam();
-                        containerParam.MainPos = new WindowsAPI.WINDOWPOS();
-                        containerParam = ObdelixMarshal.PtrToObdelixFormParam(lParam);
+                        ObdelixFormParam containerParam = ObdelixMarshal.PtrToObdelixFormParam(lParam);
                         if (fOwner.ItemType == containerParam.ItemType &&
                             fOwner.ObdelixLayout == containerParam.Layout)
                         {
@@ -367,8 +365,7 @@ namespace ObroVik.Extensions
                         else
                         {
                             //if has no other subclass
-                            IntPtr curAddress = IntPtr.Zero;
-                            curAddress = WindowsAPI.GetWindowLongCheckUnicode(Handle, WindowsAPI.GWL_WNDPROC);
+                            IntPtr curAddress = WindowsAPI.GetWindowLongCheckUnicode(Handle, WindowsAPI.GWL_WNDPROC);
                             if (curAddress == NewWindowProc)
                             {
                                 ObdelixMarshal.SaveToExistsPtr(MainPos, lParam);
@@ -397,8 +394,7 @@ namespace ObroVik.Extensions
                         {
                             if (wParam != IntPtr.Zero)
                             {
-                                ObdelixRegionParam param = new ObdelixRegionParam();
-                                param = (ObdelixRegionParam)Marshal.
+                                ObdelixRegionParam param = (ObdelixRegionParam)Marshal.
                                     PtrToStructure(wParam, typeof(ObdelixRegionParam));
                                 if (fOwner.Injected)
                                 {
@@ -628,8 +624,7 @@ namespace ObroVik.Extensions
             FunctionPtr func;
             func.addr = IntPtr.Zero;
             del.addr = NewWindowProcDelegate;
-            IntPtr ptr = IntPtr.Zero;
-            ptr = Marshal.AllocHGlobal(Marshal.SizeOf(del));
+            IntPtr ptr = Marshal.AllocHGlobal(Marshal.SizeOf(del));
             try
             {
                 Marshal.StructureToPtr(del, ptr, false);

@@ -179,8 +179,7 @@ namespace ObroVik.Extensions
 			WindowsAPI.RECT lrParam = (WindowsAPI.RECT)Marshal.PtrToStructure(lParam, typeof(WindowsAPI.RECT));
 			if (fContainerPane != null)
 			{
-				Size PaneSize = new Size(0, 0);
-				PaneSize = fRequiredSize;
+				Size PaneSize = fRequiredSize;
 				WindowsAPI.WINDOWPOS ScreenPos = fContainerPane.ScreenPos;
 				ScreenPos.flags = SWP_NOZORDER | SWP_NOACTIVATE;
 				switch (fContainerPane.FormLayout)

@@ -1606,8 +1606,7 @@ namespace ObroVik.Extensions
 		}
 		internal void DrawBackGround(System.Drawing.Graphics dc, Rectangle rect, Color color)
 		{
-			SolidBrush tmpBrush = null;
-			tmpBrush = new SolidBrush(color);
+			SolidBrush tmpBrush = new SolidBrush(color);
 			System.Drawing.Drawing2D.SmoothingMode oldMode = dc.SmoothingMode;
 			dc.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.None;
 			dc.FillRectangle(tmpBrush, rect);
@@ -2003,8 +2002,7 @@ namespace ObroVik.Extensions
 							WindowsAPI.GetSystemFont(WindowsAPI.NCFont.ncMenuFont, fontstyle));
 						try
 						{
-							SizeF tmpStrSize = new SizeF();
-							tmpStrSize = g.MeasureString(tmpValue, tmpFont);
+							SizeF tmpStrSize = g.MeasureString(tmpValue, tmpFont);
 							PointF tmpPoint = new PointF();
 							tmpPoint.X = TaskButtonOffset + rect.Left + FMenuItemHeight;
 							tmpPoint.Y = rect.Top + (rect.Height - tmpStrSize.ToSize().Height)/2;
@@ -2531,8 +2529,7 @@ namespace ObroVik.Extensions
 					(int)SubclassMessages.msgGetAppWindowPos, IntPtr.Zero, pScreenPos);
 				if(res == (int)SubclassMessages.RetBoolValue.ret_bool_true)
 				{
-					WindowsAPI.WINDOWPOS ScreenPos = new WindowsAPI.WINDOWPOS();
-					ScreenPos = (WindowsAPI.WINDOWPOS)Marshal.PtrToStructure(
+					WindowsAPI.WINDOWPOS ScreenPos = (WindowsAPI.WINDOWPOS)Marshal.PtrToStructure(
 						pScreenPos, typeof(WindowsAPI.WINDOWPOS));
 					retValue.X = ScreenPos.x; retValue.Y = ScreenPos.y;
 					retValue.Width = ScreenPos.cx; retValue.Height = ScreenPos.cy;
@@ -2578,8 +2575,7 @@ namespace ObroVik.Extensions
 		#region ObdelixDockOfficeController
 		internal bool ConnectController()
 		{
-			bool retVal = false;
-			return retVal;
+			return false;
 		}
 		internal void DisconnectController()
 		{

@@ -13,9 +13,7 @@ namespace ObroVik.Extensions
 		// ObdelixFormParam
 		public static ObdelixFormParam PtrToObdelixFormParam(IntPtr ptr)
 		{
-			ObdelixFormParam theStruct = new ObdelixFormParam();
-			theStruct = (ObdelixFormParam)Marshal.PtrToStructure(ptr, typeof(ObdelixFormParam));
-			return theStruct;
+			return (ObdelixFormParam)Marshal.PtrToStructure(ptr, typeof(ObdelixFormParam));
 		}
 
 		public static ObdelixFormParam[] PtrToObdelixFormParamArray(IntPtr ptrArray, Int32 count)
@@ -30,7 +28,6 @@ namespace ObroVik.Extensions
 				for (Int32 pos = 0; pos < count; pos++)
 				{
 					ptrCurrent = (IntPtr)(basePtr + pos * size);
-					Params[pos] = new ObdelixFormParam();
 					Params[pos] = PtrToObdelixFormParam(ptrCurrent);
 				}
 				return Params;
@@ -55,7 +52,6 @@ namespace ObroVik.Extensions
 				for (Int32 pos = 0; pos < count; pos++)
 				{
 					ptrCurrent = (IntPtr)(basePtr + pos * size);
-					Param = new ObdelixFormParam();
 					Param = PtrToObdelixFormParam(ptrCurrent);
 					formParams.Add(Param);
 				}
@@ -145,9 +141,7 @@ namespace ObroVik.Extensions
 		// WINDOWPOS
 		public static WindowsAPI.WINDOWPOS PtrToWINDOWPOS(IntPtr ptr)
 		{
-			WindowsAPI.WINDOWPOS theStruct = new WindowsAPI.WINDOWPOS();
-			theStruct = (WindowsAPI.WINDOWPOS)Marshal.PtrToStructure(ptr, typeof(WindowsAPI.WINDOWPOS));
-			return theStruct;
+			return (WindowsAPI.WINDOWPOS)Marshal.PtrToStructure(ptr, typeof(WindowsAPI.WINDOWPOS));
 		}
 
 		public static void SaveToExistsPtr(WindowsAPI.WINDOWPOS theStruct, IntPtr ptr)

@@ -18,14 +18,12 @@ namespace ObroVik.WD
 
     protected override IntPtr FindIn2002(IntPtr HostHandle, FindWindowCondition condition)
     {
-      IntPtr res = FindChildWindowV(HostHandle, "Envelope", "MsoCommandBar", string.Empty, true, MustVisible(condition));
-      return res;
+      return FindChildWindowV(HostHandle, "Envelope", "MsoCommandBar", string.Empty, true, MustVisible(condition));
     }
 
     protected override IntPtr FindIn2003(IntPtr HostHandle, FindWindowCondition condition)
     {
-      IntPtr res = FindChildWindowV(HostHandle, "Envelope", "MsoCommandBar", string.Empty, true, MustVisible(condition));
-      return res;
+      return FindChildWindowV(HostHandle, "Envelope", "MsoCommandBar", string.Empty, true, MustVisible(condition));
     }
 
     protected override IntPtr FindIn2007(IntPtr HostHandle, FindWindowCondition condition)

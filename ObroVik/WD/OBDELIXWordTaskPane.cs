@@ -465,8 +465,7 @@ namespace ObroVik.WD
 		}
 		internal override RegistryKey ObdelixRegistryKey()
 		{
-			RegistryKey key = Registry.CurrentUser.CreateSubKey("Software").CreateSubKey("Microsoft").CreateSubKey("Office").CreateSubKey("Word").CreateSubKey("AddIns").CreateSubKey("ADXWDForm");
-			return key;
+			return Registry.CurrentUser.CreateSubKey("Software").CreateSubKey("Microsoft").CreateSubKey("Office").CreateSubKey("Word").CreateSubKey("AddIns").CreateSubKey("ADXWDForm");
 		}
 		internal override RegistryKey ObdelixLocalRegistryKey()
 		{

@@ -620,9 +620,7 @@ namespace ObroVik.WD
           internal OBDELIXWordTaskPane CreateTaskPane()
           {
                if (this.FormsManager.CallingAssembly == null) return null;
-               object ctlObj = null;
-			
-               ctlObj = this.FormsManager.CallingAssembly.CreateInstance(this.AssemblyTaskPaneClassName);
+               object ctlObj = this.FormsManager.CallingAssembly.CreateInstance(this.AssemblyTaskPaneClassName);
                if (ctlObj == null)
                {
                     return null;

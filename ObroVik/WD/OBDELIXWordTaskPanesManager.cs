@@ -666,8 +666,7 @@ public sealed class OBDELIXWordTaskPanesManager : Component {
 		if (this.AddinModule != null) {
 			Microsoft.Win32.RegistryKey x = ObroVik.Extensions.AddinModuleWrapper.GetRegistryKey(this.AddinModule);
 			if (x != null) {
-				Microsoft.Win32.RegistryKey addinkey = x.CreateSubKey(ObroVik.WD.Globals.ADXWDForm);
-				return addinkey;
+				return x.CreateSubKey(ObroVik.WD.Globals.ADXWDForm);
 			}
 		}
 		return null;
@@ -682,8 +681,7 @@ public sealed class OBDELIXWordTaskPanesManager : Component {
 	
 	#region Proccessing windows
 	private void DoProcessAllWordWindows() {
-		ObroVik.Extensions.WindowsAPI.FindWindowUtil fw = null;
-		fw = new ObroVik.Extensions.WindowsAPI.FindWindowUtil(IntPtr.Zero, 0, Globals.WordWindowClassName, string.Empty);
+		ObroVik.Extensions.WindowsAPI.FindWindowUtil fw = new ObroVik.Extensions.WindowsAPI.FindWindowUtil(IntPtr.Zero, 0, Globals.WordWindowClassName, string.Empty);
 		foreach (IntPtr handle in fw.Handles) {
 			if (ObroVik.Extensions.WindowsAPI.IsWindowVisible(handle)) {
 				using (WordContextArgs wContext = new WordContextArgs(this, handle)) {
@@ -869,8 +867,7 @@ public sealed class OBDELIXWordTaskPanesManager : Component {
 	private OBDELIXWordTaskPane CreateForm(OBDELIXWordTaskPanesCollectionItem Item) {
 		if (Item == null) return null;
 		if (this.CallingAssembly == null) return null;
-		Object taskPaneObj = null;
-		taskPaneObj = this.CallingAssembly.CreateInstance(Item.AssemblyTaskPaneClassName);
+		Object taskPaneObj = this.CallingAssembly.CreateInstance(Item.AssemblyTaskPaneClassName);
 		if (taskPaneObj == null) return null;
 		else if (taskPaneObj is OBDELIXWordTaskPane) {
 			return taskPaneObj as OBDELIXWordTaskPane;
