@@ -663,7 +663,7 @@ Public Class AddinModule
         End With
 
         objWord = Nothing
-        PlayWave("SystemAsterisk", 1)
+        PlayWave("SystemAsterisk", SND_ASYNC)
     End Sub
 
     Private Sub mbtnRemove_Click(ByVal sender As Object) Handles mbtnRemove.Click

@@ -346,7 +346,7 @@ Partial Public Class frmFLAss
                 End With
             End If
             ' This sound plays only on the success path, because GoTo Klar skips it.
-            PlayWave("SystemAsterisk", 1)
+            PlayWave("SystemAsterisk", SND_ASYNC)
 Klar:
             If Err.Number <> 0 Then WriteLOG("! DoIt: " & Err.Description)
             .ScreenUpdating = True

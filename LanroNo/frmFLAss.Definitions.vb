@@ -397,7 +397,7 @@ Partial Public Class frmFLAss
                 .LMArt = clLMArt.SelectedIndex
                 .LMDicke = clLMDicke.SelectedIndex
                 SaveData()
-                PlayWave("SystemAsterisk", 1)
+                PlayWave("SystemAsterisk", SND_ASYNC)
                 Changed = False
             End With
         ElseIf sender Is btnDelDefinition Then

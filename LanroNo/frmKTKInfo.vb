@@ -14,7 +14,7 @@ Public Class frmKTKInfo
         '---
         TranslateControls(Me.Controls, ttForm)
         '---
-        btnShowOrder.Text = IIf(CurrLang = 0, "Vollversion bestellen", "Order full version")
+        btnShowOrder.Text = IIf(CurrLang = lngDeutsch, "Vollversion bestellen", "Order full version")
         ' The order button is shown only when a BestellDOC or a BestellURL setting is present;
         ' BestellDOC is read first.
         Dim Tmp As String = GetSetting("DranoNia", "WdFLAss", "BestellDOC", "")
@@ -26,7 +26,7 @@ Public Class frmKTKInfo
         lblProdukt.Text = txtProgName & " v" & "6.00"
         lblCR.Text = Year(Now) & " ©  DranoNia Publishing, Max Muster"
         '----
-        If CurrLang = 1 Then
+        If CurrLang = lngEnglisch Then
             ' The English view hides the German-only items, and halving the width below leaves the
             ' right column (controls from x 380 on) outside the form.
             lblKatAnforderung.Visible = False
@@ -124,7 +124,7 @@ Public Class frmKTKInfo
 
     Private Sub llKatalog_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llInfoMail.LinkClicked
         ' The mail subject depends on the language.
-        Dim Tmp As String = IIf(CurrLang = 0, "Kataloganforderung...", "Infos...")
+        Dim Tmp As String = IIf(CurrLang = lngDeutsch, "Kataloganforderung...", "Infos...")
         runURL("mailto:katalog@dranonia.example?Subject=" & Tmp)
     End Sub
 

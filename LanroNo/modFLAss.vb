@@ -229,7 +229,7 @@ err_SaveData:
             .ActiveWindow.View.Type = intViewType
         End With
 
-        PlayWave("SystemAsterisk", 1)
+        PlayWave("SystemAsterisk", SND_ASYNC)
 
         Exit Sub
 

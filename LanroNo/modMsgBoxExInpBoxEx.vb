@@ -76,7 +76,7 @@ Module modMsgBoxExInpBoxEx
       If strOBVATOPath <> "" Then
         strOBVATOPath = AddSlash(strOBVATOPath) & "Boing.wav"
         If Dir(strOBVATOPath) <> "" Then
-          PlayWave(strOBVATOPath, 1)
+          PlayWave(strOBVATOPath, SND_ASYNC)
         Else
           Beep()
         End If
@@ -196,7 +196,7 @@ Module modMsgBoxExInpBoxEx
         End If
 
         If Dir(strOBVATOPath) <> "" Then
-          PlayWave(strOBVATOPath, 1)
+          PlayWave(strOBVATOPath, SND_ASYNC)
         Else
           Beep()
         End If

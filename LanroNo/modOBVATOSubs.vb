@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 Imports System.Reflection
 
 Module modOBVATOSubs
-    Public CurrLang As Byte = 0 'Language ID: 0=Deutsch, 1=Englisch 
+    Public CurrLang As Byte = lngDeutsch 'Language ID: 0=Deutsch, 1=Englisch 
     Public LangChanged As Boolean = False
 
     Public DoProto As Boolean = False
@@ -132,7 +132,7 @@ Module modOBVATOSubs
         End If
 
         If (sParameters = "") And (sDefaultDir = "") Then
-            lRetVal = ShellExecuteForExplore(Owner, sOperation, sFile, IntPtr.Zero, 0, 1) ' vbNormalFocus = 1
+            lRetVal = ShellExecuteForExplore(Owner, sOperation, sFile, IntPtr.Zero, 0, SW_SHOWNORMAL)
         Else
             lRetVal = ShellExecute(Owner, sOperation, sFile, sParameters, sDefaultDir, eShowCmd)
         End If
@@ -552,7 +552,7 @@ Module modOBVATOSubs
         On Error Resume Next
         If strMsg <> "" Then strMsg = "'" & strMsg & "'"
         Beep()
-        MsgBox(IIf(CurrLang = 0, "Funktion " & strMsg & " noch nicht freigegeben...", _
+        MsgBox(IIf(CurrLang = lngDeutsch, "Funktion " & strMsg & " noch nicht freigegeben...", _
                            "Function " & strMsg & " not available yet..."), MsgBoxStyle.Information, txtTitel)
     End Sub
     Public Sub ShowInfo()
@@ -580,7 +580,7 @@ Module modOBVATOSubs
             strHelpnameW16 = Dir$(strPath & DOCFile & ".*")
             If strHelpnameW16 = "" Or Dir$(strPath & strHelpnameW16) = "" Then
                 Dim strMsg As String
-                strMsg = IIf(CurrLang = 0, _
+                strMsg = IIf(CurrLang = lngDeutsch, _
                             "Sie finden eine Kurz-Anleitung zu diesem Add-In im Start-Menü unter 'Programme-DranoNia'...", _
                             "You'll find a first steps documentation in 'Start-Programs-DranoNia'...")
                 Beep()

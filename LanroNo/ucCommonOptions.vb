@@ -121,7 +121,7 @@ Public Class ucCommonOptions
         strComp = GetSetting("DranoNia", "WdFLAss", "CurrLang", "0")
         ' Any stored value other than 0 selects English.
         CurrLang = CByte(Val(strComp))
-        If CurrLang = 0 Then
+        If CurrLang = lngDeutsch Then
             rbGerman.Checked = True
         Else
             rbEnglish.Checked = True
@@ -153,9 +153,9 @@ Public Class ucCommonOptions
         Dim i As Byte
 
         If rbGerman.Checked Then
-            i = 0
+            i = lngDeutsch
         Else
-            i = 1
+            i = lngEnglisch
         End If
 
         ' Click also fires on an already checked button, so settings and title are only touched on
@@ -202,7 +202,7 @@ Public Class ucCommonOptions
         ' Err.Number.
         If Err.Number <> 0 Then
             Beep()
-            MsgBox(GetApplicationName() & IIf(CurrLang = 0, " nicht gefunden...", " not running..."), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, txtTitel)
+            MsgBox(GetApplicationName() & IIf(CurrLang = lngDeutsch, " nicht gefunden...", " not running..."), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, txtTitel)
 
         Else
             Dim strAddIn As String
@@ -215,7 +215,7 @@ Public Class ucCommonOptions
             My.Computer.Clipboard.SetText(strAddIn)
 
             Beep()
-            MsgBox(strAddIn & vbNewLine & IIf(CurrLang = 0, "Aufstellung wurde in die Zwischenablage kopiert und kann nun in eine Nachricht an den Kundenservice eingefügt werden...", "List was copied to clipboard and may now be inserted into a mail to customer service..."), MsgBoxStyle.Information + MsgBoxStyle.OkOnly, txtTitel)
+            MsgBox(strAddIn & vbNewLine & IIf(CurrLang = lngDeutsch, "Aufstellung wurde in die Zwischenablage kopiert und kann nun in eine Nachricht an den Kundenservice eingefügt werden...", "List was copied to clipboard and may now be inserted into a mail to customer service..."), MsgBoxStyle.Information + MsgBoxStyle.OkOnly, txtTitel)
 
         End If
 
@@ -228,7 +228,7 @@ Public Class ucCommonOptions
     Private Sub btnLOGExplorer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLOGExplorer.Click
         On Error Resume Next
 
-        SendMessage(btnLOGExplorer.Handle(), 8, False, 0)
+        SendMessage(btnLOGExplorer.Handle(), WM_KILLFOCUS, False, 0)
 
         Dim ret As Long
         Dim sLOGPath As String
@@ -243,7 +243,7 @@ Public Class ucCommonOptions
     Private Sub btnLOGNotepad_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLOGNotepad.Click
         On Error Resume Next
 
-        SendMessage(btnLOGNotepad.Handle(), 8, False, 0)
+        SendMessage(btnLOGNotepad.Handle(), WM_KILLFOCUS, False, 0)
 
         Dim ret
         Dim sFile As String
@@ -254,7 +254,7 @@ Public Class ucCommonOptions
         sFile = sLOGPath & "ErrorLOG.txt"
         ' Dir returns an empty string when the file does not exist.
         If Dir(sFile) = "" Then
-            MsgBox(IIf(CurrLang = 0, "LOG-Datei nicht gefunden...", "LOG file not found..."), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, txtTitel)
+            MsgBox(IIf(CurrLang = lngDeutsch, "LOG-Datei nicht gefunden...", "LOG file not found..."), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, txtTitel)
         Else
             ret = Shell("notepad.exe """ & sFile & """", vbMaximizedFocus)
         End If
@@ -265,7 +265,7 @@ Public Class ucCommonOptions
     Private Sub btnLOGClipboard_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnLOGClipboard.Click
         On Error Resume Next
 
-        SendMessage(btnLOGClipboard.Handle(), 8, False, 0)
+        SendMessage(btnLOGClipboard.Handle(), WM_KILLFOCUS, False, 0)
 
         Dim sFile As String
         Dim sChars As String
@@ -276,7 +276,7 @@ Public Class ucCommonOptions
         sLOGPath = AppDataPath()
         sFile = sLOGPath & "ErrorLOG.txt"
         If Dir(sFile) = "" Then
-            MsgBox(IIf(CurrLang = 0, "LOG-Datei nicht gefunden...", "LOG file not found..."), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, txtTitel)
+            MsgBox(IIf(CurrLang = lngDeutsch, "LOG-Datei nicht gefunden...", "LOG file not found..."), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, txtTitel)
             Exit Sub
         End If
 
@@ -290,7 +290,7 @@ Public Class ucCommonOptions
         My.Computer.Clipboard.SetText(sChars)
 
         Beep()
-        MsgBox(IIf(CurrLang = 0, "Inhalt aus LOG-Datei wurde in Zwischenablage kopiert...", "Contents of LOG file copied to clipboard..."), MsgBoxStyle.Information + MsgBoxStyle.OkOnly, txtTitel)
+        MsgBox(IIf(CurrLang = lngDeutsch, "Inhalt aus LOG-Datei wurde in Zwischenablage kopiert...", "Contents of LOG file copied to clipboard..."), MsgBoxStyle.Information + MsgBoxStyle.OkOnly, txtTitel)
 
     End Sub
 
@@ -306,12 +306,12 @@ Public Class ucCommonOptions
         sFile = sLOGPath & "ErrorLOG.txt"
         If Dir(sFile) = "" Then
             Beep()
-            MsgBox(IIf(CurrLang = 0, "LOG-Datei nicht gefunden...", "LOG file not found..."), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, txtTitel)
+            MsgBox(IIf(CurrLang = lngDeutsch, "LOG-Datei nicht gefunden...", "LOG file not found..."), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, txtTitel)
             Exit Sub
         End If
 
         sMsg = sFile & vbNewLine & vbNewLine
-        sMsg = sMsg & IIf(CurrLang = 0, "wirklich löschen?", "really delete?")
+        sMsg = sMsg & IIf(CurrLang = lngDeutsch, "wirklich löschen?", "really delete?")
 
         Beep()
         If MsgBox(sMsg, MsgBoxStyle.Question + MsgBoxStyle.YesNo, txtTitel) = vbNo Then
@@ -321,7 +321,7 @@ Public Class ucCommonOptions
         ' If deletion fails, execution continues and the confirmation sound still plays.
         Kill(sFile)
 
-        PlayWave("SystemAsterisk", 1)
+        PlayWave("SystemAsterisk", SND_ASYNC)
 
     End Sub
 

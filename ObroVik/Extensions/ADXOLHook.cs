@@ -144,8 +144,8 @@ namespace ObroVik.Extensions
 		internal void UpdateOLScrollBar(IntPtr ScrollHandle)
 		{
 			IntPtr ParHandle = WindowsAPI.GetParent(ScrollHandle);
-			IntPtr WindowProc = WindowsAPI.GetWindowLongCheckUnicode(ParHandle, -4);
-			if ((int)WindowsAPI.CallWindowProc(WindowProc, ParHandle, (int)SubclassMessages.msgExists, IntPtr.Zero, IntPtr.Zero) == 77)
+			IntPtr WindowProc = WindowsAPI.GetWindowLongCheckUnicode(ParHandle, WindowsAPI.GWL_WNDPROC);
+			if ((int)WindowsAPI.CallWindowProc(WindowProc, ParHandle, (int)SubclassMessages.msgExists, IntPtr.Zero, IntPtr.Zero) == OBDELIXWindowMessage.msgResult)
 			{
 				AppScrollWindow.Handle = IntPtr.Zero;
 				AppScrollWindow.Handle = ScrollHandle;

@@ -174,7 +174,7 @@ namespace ObroVik.Extensions
                                 {
                                     if (ActiveControl != IntPtr.Zero)
                                     {
-                                        WindowsAPI.PostMessage(ActiveControl, (int)SubclassMessages.msgObdelixCommand, (IntPtr)44, IntPtr.Zero);
+                                        WindowsAPI.PostMessage(ActiveControl, (int)SubclassMessages.msgObdelixCommand, (IntPtr)(int)ObdelixCommand.obdelixSetFocus, IntPtr.Zero);
                                         ActiveControl = IntPtr.Zero;
                                     }
                                 }

@@ -126,7 +126,7 @@ namespace ObroVik.Extensions
         pSend = Marshal.AllocHGlobal(Marshal.SizeOf(awp));
         Marshal.StructureToPtr(awp, pSend, false);
         Utils.SendMessageFindWindows(WindowsAPI.GetDesktopWindow(), IntPtr.Zero, Utils.OBDELIXOeReceiverWindowCaption, 
-          "", (int)SubclassMessages.msgObdelixCommand, (IntPtr)88, pSend, false);
+          "", (int)SubclassMessages.msgObdelixCommand, (IntPtr)(int)ObdelixCommand.obdelixAuditWindowParam, pSend, false);
       }
       finally 
       {

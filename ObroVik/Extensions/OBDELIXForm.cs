@@ -790,7 +790,7 @@ namespace ObroVik.Extensions
                         if (fInjected)
                         {
                             int result = (int) SendFormContainer((int) SubclassMessages.msgGetContainerForm, fFormRegion.State);
-		                    bool cond4 = result == 55;
+		                    bool cond4 = result == Utils.obdelixMessage_IsContainer;
                             if (!cond4)
                             {
                                 if (fAppWindow.CurrentProcEqualMyNewProc())

@@ -67,7 +67,7 @@ namespace ObroVik.Extensions
 
 			IntPtr			lOldWindowProc		=	WindowsAPI.GetWindowLongCheckUnicode(handle, (int)OBDELIXWindowLongFlags.GWL_WNDPROC);
 
-			if(WindowsAPI.CallWindowProc(lOldWindowProc, handle, (int)SubclassMessages.msgUpdateClipRegion, graphics.DC, UpdateRgn) == (IntPtr)77)
+			if(WindowsAPI.CallWindowProc(lOldWindowProc, handle, (int)SubclassMessages.msgUpdateClipRegion, graphics.DC, UpdateRgn) == (IntPtr)WindowsAPI.SUCCESSCODE)
 			{				
 				result	=	true;
 				graphics.UpdateDC(SourceDC);
@@ -128,7 +128,7 @@ namespace ObroVik.Extensions
 			bool			result				=	false;
 			IntPtr			lOldWindowProc		=	WindowsAPI.GetWindowLongCheckUnicode(Handle, (int)OBDELIXWindowLongFlags.GWL_WNDPROC);
 
-			if(WindowsAPI.CallWindowProc(lOldWindowProc, Handle, (int)SubclassMessages.msgUpdateClipRegion, graphics.DC, UpdateRgn) == (IntPtr)77)
+			if(WindowsAPI.CallWindowProc(lOldWindowProc, Handle, (int)SubclassMessages.msgUpdateClipRegion, graphics.DC, UpdateRgn) == (IntPtr)WindowsAPI.SUCCESSCODE)
 			{				
 				result	=	true;
 				graphics.UpdateDC(SourceDC);
@@ -150,7 +150,7 @@ namespace ObroVik.Extensions
 		internal override void UpdateParam(WindowsAPI.WINDOWPOS ARegionPos, IntPtr AHandle)
 		{
 			IntPtr lOldWindowProc = WindowsAPI.GetWindowLongCheckUnicode(AHandle, (int)OBDELIXWindowLongFlags.GWL_WNDPROC);
-			if(WindowsAPI.CallWindowProc(lOldWindowProc, AHandle, (int)SubclassMessages.msgExists, IntPtr.Zero, IntPtr.Zero) == (IntPtr)77)
+			if(WindowsAPI.CallWindowProc(lOldWindowProc, AHandle, (int)SubclassMessages.msgExists, IntPtr.Zero, IntPtr.Zero) == (IntPtr)WindowsAPI.SUCCESSCODE)
 			{
 				originalPos	=	ARegionPos;
 				Handle		=	AHandle;

@@ -259,7 +259,7 @@ namespace ObroVik.Extensions
                     }
                     else if (uMsg == (int)SubclassMessages.msgGetTypeSublass)
                     {
-                        return 101;
+                        return Utils.obdelixMessage_IsNET_Subclass;
                     }
                     else if (uMsg == (int)SubclassMessages.msgAddForm)
                     {
@@ -485,12 +485,12 @@ namespace ObroVik.Extensions
                             if (fOwner.ItemType == ContainParam.ItemType &&
                                 fOwner.ObdelixLayout == ContainParam.Layout)
                             {
-                                SetFormResult = 99;
+                                SetFormResult = Utils.obdelixMessage_IsOneForm;
                                 if (fOwner.fContainer != null)
                                 {
                                     if (fOwner.fContainer.Count > 0)
                                     {
-                                        SetFormResult = 55;
+                                        SetFormResult = Utils.obdelixMessage_IsContainer;
                                     }
                                 }
                                 return SetFormResult;

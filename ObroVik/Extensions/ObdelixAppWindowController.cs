@@ -429,7 +429,7 @@ namespace ObroVik.Extensions
 				if (fAppHandle != IntPtr.Zero)
 				{
 					IntPtr hWndParent = WindowsAPI.GetParent(fAppHandle);
-					for (IntPtr hWnd = WindowsAPI.GetWindow(hWndParent, /*GW_CHILD*/ 5); (int)hWnd > 0; hWnd = WindowsAPI.GetWindow(hWnd, /*GW_HWNDNEXT*/ 2))
+					for (IntPtr hWnd = WindowsAPI.GetWindow(hWndParent, WindowsAPI.GW_CHILD); (int)hWnd > 0; hWnd = WindowsAPI.GetWindow(hWnd, WindowsAPI.GW_HWNDNEXT))
 					{
 						if (hWnd != fPaneHandle)
 						{

@@ -1394,7 +1394,7 @@ namespace ObroVik.Extensions
 						if(tmpHandle != IntPtr.Zero && tmpHandle != ObdelixControl.Handle)
 						{
 							if(WindowsAPI.SendMessage(tmpHandle, (int)SubclassMessages.msgObdelixCommand,
-								(IntPtr)(int)SubclassMessages.ObdelixCommandParam.ssRestoreFloating, IntPtr.Zero) == (IntPtr)77)
+								(IntPtr)(int)SubclassMessages.ObdelixCommandParam.ssRestoreFloating, IntPtr.Zero) == (IntPtr)(int)SubclassMessages.RetBoolValue.ret_bool_true)
 								ObdelixControl.ReleaseFloating();
 						}
 						else ObdelixControl.Activate();

@@ -205,7 +205,7 @@ namespace ObroVik.Extensions
 				IntPtr wp = Marshal.AllocHGlobal(Marshal.SizeOf(param));
 				try
 				{
-					if ((int)SubclassMessages.msgGetRegionParam.SendMessage(RegionHandle, wp, (IntPtr)(int)layout) == 77)
+					if ((int)SubclassMessages.msgGetRegionParam.SendMessage(RegionHandle, wp, (IntPtr)(int)layout) == OBDELIXWindowMessage.msgResult)
 					{
 						param = (ObdelixRegionParam)Marshal.PtrToStructure(wp, typeof(ObdelixRegionParam));
 						rslt = true;
@@ -229,7 +229,7 @@ namespace ObroVik.Extensions
 				try
 				{
 					Marshal.StructureToPtr(param, wp, false);
-					if ((int)SubclassMessages.msgSetRegionParam.SendMessage(RegionHandle, wp, (IntPtr)(int)layout) == 77)
+					if ((int)SubclassMessages.msgSetRegionParam.SendMessage(RegionHandle, wp, (IntPtr)(int)layout) == OBDELIXWindowMessage.msgResult)
 						rslt = true;
 				}
 				finally

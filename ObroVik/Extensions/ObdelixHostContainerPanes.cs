@@ -580,7 +580,7 @@ internal class ObdelixContainerPaneOL : ObdelixContainerPane
         return;
 
       try {
-        if ((int)WindowsAPI.CallWindowProc(AppWindow.OldWindowProc, AppWindow.Handle, (int)SubclassMessages.msgExists, IntPtr.Zero, IntPtr.Zero) == 77 )
+        if ((int)WindowsAPI.CallWindowProc(AppWindow.OldWindowProc, AppWindow.Handle, (int)SubclassMessages.msgExists, IntPtr.Zero, IntPtr.Zero) == OBDELIXWindowMessage.msgResult )
           return;
       } 
       catch (Exception ex) 
@@ -713,14 +713,14 @@ internal class ObdelixContainerPaneOE : ObdelixContainerPane
   {
     double DPI96 = 0.93, officeDPI = 0.85;
     double rt = 1;
-    if (PixelsPerInch != 96) 
+    if (PixelsPerInch != PixelsPerInchNormal) 
     {
       if (AppVersion == OBDELIXHostVersion.vOEVista)
       {
         DPI96 = 0.89;
       }
 
-      rt = PixelsPerInch/(double)96;
+      rt = PixelsPerInch/(double)PixelsPerInchNormal;
       if (rt < 1)	
         rt /= officeDPI; 
       else	
@@ -792,7 +792,7 @@ internal class ObdelixContainerPaneOE : ObdelixContainerPane
       {
         myBrush.Color = SystemColors.Control;
         dc.FillRectangle(myBrush, rect);
-        myPen.Color = Utils.GetSystemColor(16);
+        myPen.Color = Utils.GetSystemColor((int)WindowsAPI.SystemColors.COLOR_BTNSHADOW);
         dc.DrawRectangle(myPen, new Rectangle(rect.Left, rect.Top, rect.Width - 1, rect.Height-1));
         myPen.Color = Color.White;
         dc.DrawRectangle(myPen, new Rectangle(rect.Left+1, rect.Top+1, rect.Width-3, rect.Height-3));

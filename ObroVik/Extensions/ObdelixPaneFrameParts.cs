@@ -156,7 +156,7 @@ namespace ObroVik.Extensions
         internal override void DoMouseHover(object Sender, int Param, Point MousePt)
         {
             base.DoMouseHover(Sender, Param, MousePt);
-            if (Param == 512)
+            if (Param == (int)WindowsAPI.Messages.WM_MOUSEMOVE)
                 Owner.SetMouseCursor(Cursors.Default);
         }
     }
@@ -234,7 +234,7 @@ namespace ObroVik.Extensions
         internal override void DoMouseHover(object Sender, int Param, Point MousePt)
         {
             base.DoMouseHover(Sender, Param, MousePt);
-            if (Param == 512)
+            if (Param == (int)WindowsAPI.Messages.WM_MOUSEMOVE)
             {
                 Cursor C = Cursors.Default;
 

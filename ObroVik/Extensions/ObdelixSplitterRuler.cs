@@ -71,7 +71,7 @@ namespace ObroVik.Extensions
 				IntPtr parPtr = Marshal.AllocHGlobal(IntPtr.Size);
 				try 
 				{											
-					if ((int)SubclassMessages.msgExistsLayout.SendMessage(parent, (IntPtr)16, parPtr) == 77)
+					if ((int)SubclassMessages.msgExistsLayout.SendMessage(parent, (IntPtr)(int)OBDELIXWindowLayout.Client, parPtr) == OBDELIXWindowMessage.msgResult)
 						parent = Marshal.ReadIntPtr(parPtr); 
 				}
 				finally 

@@ -112,7 +112,6 @@ namespace ObroVik.Extensions
 
         internal static int GetSize(IntPtr WindowHandle, OBDELIXWindowLayout WindowLayout)
         {
-            int obdelixMessageOk = 77;
             ObdelixRegionParam RegionParam = new ObdelixRegionParam();
             IntPtr PointerRegionParam = System.Runtime.InteropServices.Marshal.AllocHGlobal(System.Runtime.InteropServices.Marshal.SizeOf(RegionParam));
             IntPtr ResultEx = IntPtr.Zero;
@@ -120,7 +119,7 @@ namespace ObroVik.Extensions
             try
             {
                 ResultEx = WindowsAPI.SendMessage(WindowHandle, (int)SubclassMessages.msgGetRegionSize, PointerRegionParam, new IntPtr((int)WindowLayout));
-                if (((int)ResultEx) == obdelixMessageOk)
+                if (((int)ResultEx) == obdelixMessageResult)
                 {
                     RegionParam = (ObdelixRegionParam)System.Runtime.InteropServices.Marshal.PtrToStructure(PointerRegionParam, typeof(ObdelixRegionParam));
 
@@ -207,7 +206,7 @@ namespace ObroVik.Extensions
                 {
                     if (NextWnd != AHandle)
                     {
-                        int tmp = (int)SubclassMessages.msgNegotiateWindowPane.SendMessage(NextWnd, (IntPtr)(int)7, RectPointer);
+                        int tmp = (int)SubclassMessages.msgNegotiateWindowPane.SendMessage(NextWnd, (IntPtr)(int)AppNegotiateFunctionCode.GetFullClientArea, RectPointer);
                         Rect = (WindowsAPI.RECT)Marshal.PtrToStructure(RectPointer, typeof(WindowsAPI.RECT));
                         if ((tmp == Utils.obdelixMessageResult) || !WindowsAPI.IsRectEmpty(ref Rect))
                         {
@@ -319,7 +318,7 @@ namespace ObroVik.Extensions
         {
             if (WindowsAPI.IsWindowVisible(StartWnd))
             {
-                WindowsAPI.SendMessage(StartWnd, 0x000F, IntPtr.Zero, IntPtr.Zero);
+                WindowsAPI.SendMessage(StartWnd, (int)WindowsAPI.Messages.WM_PAINT, IntPtr.Zero, IntPtr.Zero);
                 for (IntPtr NextWnd = WindowsAPI.GetWindow(StartWnd, WindowsAPI.GW_CHILD); (int)NextWnd > 0; NextWnd = WindowsAPI.GetWindow(NextWnd, WindowsAPI.GW_HWNDNEXT))
                     PaintAll(NextWnd);
             }
@@ -335,7 +334,7 @@ namespace ObroVik.Extensions
             Marshal.StructureToPtr(messageCluster, ptrMessageCluster, false);
 
             if (WindowsAPI.IsWindow(handle))
-                WindowsAPI.PostMessage(handle, (int)SubclassMessages.msgObdelixCommand, new IntPtr(122), ptrMessageCluster);
+                WindowsAPI.PostMessage(handle, (int)SubclassMessages.msgObdelixCommand, new IntPtr((int)ObdelixCommand.obdelixPostMessageCmd), ptrMessageCluster);
             else
                 Marshal.FreeHGlobal(ptrMessageCluster);
         }

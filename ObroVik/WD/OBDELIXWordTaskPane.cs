@@ -526,7 +526,7 @@ namespace ObroVik.WD
 		internal override void DoAppWindowProcessWM_PARENTNOTIFY(IntPtr hwnd, int uMsg, IntPtr wParam, IntPtr lParam)
 		{
 			int low = WindowsAPI.LOWORD(wParam.ToInt32());
-			if (low == 2)
+			if (low == WindowsAPI.WM_DESTROY)
 			{
                 AppWindowProperty prop = this.fAppWindowProperty;
 				if (prop.WindowHandle == lParam)

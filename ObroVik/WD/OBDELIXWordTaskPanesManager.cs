@@ -531,14 +531,14 @@ public sealed class OBDELIXWordTaskPanesManager : Component {
 	}
 	
 	internal ObroVik.Extensions.OBDELIXWindowLayout GetObdelixLayout(OBDELIXWordTaskPanesCollectionItem Item, ObroVik.Extensions.ObdelixItemType ItemType) {
-		switch ((int)Item.Position) {
-			case 1:
+		switch (Item.Position) {
+			case OBDELIXWordTaskPanePosition.Top:
 				return ObroVik.Extensions.OBDELIXWindowLayout.Top;
-			case 2:
+			case OBDELIXWordTaskPanePosition.Bottom:
 				return ObroVik.Extensions.OBDELIXWindowLayout.Bottom;
-			case 3:
+			case OBDELIXWordTaskPanePosition.Right:
 				return ObroVik.Extensions.OBDELIXWindowLayout.Right;
-			case 6:
+			case OBDELIXWordTaskPanePosition.Left:
 				return ObroVik.Extensions.OBDELIXWindowLayout.Left;
 			default:
 				throw new Exception("GetObdelixLayout: The accordance not found.");
