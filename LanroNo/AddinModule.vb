@@ -510,7 +510,7 @@ Public Class AddinModule
         Dim objDlg As frmFLAss
         Dim myPage As ComponentFactory.Krypton.Navigator.KryptonPage
         Dim frmTag As String
-        Dim frmResult As String
+        Dim strShowInInsTab As String
 
         DoEvents()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
@@ -543,10 +543,10 @@ Public Class AddinModule
         ' The setting is applied only when RibbonUpdate is set. An empty value means none is
         ' stored, and visibility stays unchanged.
         If RibbonUpdate Then
-            frmResult = GetSetting("DranoNia", "WdFLAss", "ShowInInsTab", "")
-            If frmResult <> "" Then
+            strShowInInsTab = GetSetting("DranoNia", "WdFLAss", "ShowInInsTab", "")
+            If strShowInInsTab <> "" Then
                 ' Einfügen-Tab
-                obdelixInsTabGroup.Visible = (frmResult = "1")
+                obdelixInsTabGroup.Visible = (strShowInInsTab = "1")
             End If
         End If
 
@@ -572,7 +572,7 @@ Public Class AddinModule
 
         Dim objDlg As frmFLAss
         Dim frmTag As String
-        Dim frmResult As String
+        Dim strShowInInsTab As String
         Dim objWord As Word.Application = gobjWord
 
         ' ElseIf ensures ActiveDocument is read only when at least one window is open.
@@ -606,10 +606,10 @@ Public Class AddinModule
         DoEvents()
 
         If RibbonUpdate Then
-            frmResult = GetSetting("DranoNia", "WdFLAss", "ShowInInsTab", "")
-            If frmResult <> "" Then
+            strShowInInsTab = GetSetting("DranoNia", "WdFLAss", "ShowInInsTab", "")
+            If strShowInInsTab <> "" Then
                 ' Einfügen-Tab
-                obdelixInsTabGroup.Visible = (frmResult = "1")
+                obdelixInsTabGroup.Visible = (strShowInInsTab = "1")
             End If
         End If
 
@@ -632,7 +632,7 @@ Public Class AddinModule
         ' A True result stops the action.
         If CheckLicenses() Then Exit Sub
 
-        Dim OutlineOld As Integer
+        Dim ViewTypeOld As Integer
 
         Dim objWord As Word.Application = gobjWord
 
@@ -644,7 +644,7 @@ Public Class AddinModule
             ' Split Window when AutoSetMark activated
             objWord.ActiveWindow.Panes(2).Close()
         End If
-        OutlineOld = CInt(objWord.ActiveWindow.ActivePane.View.Type)
+        ViewTypeOld = CInt(objWord.ActiveWindow.ActivePane.View.Type)
         objWord.ActiveWindow.ActivePane.View.Type = Word.WdViewType.wdPrintView
         objWord.ActiveWindow.ActivePane.View.SeekView = Word.WdSeekView.wdSeekCurrentPageHeader
         ' Only the first-page header of section 1 is searched for the marks.

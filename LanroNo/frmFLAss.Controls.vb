@@ -238,14 +238,14 @@ Partial Public Class frmFLAss
             Dim Header As W.HeaderFooter = .ActiveDocument.Sections(1).Headers(W.WdHeaderFooterIndex.wdHeaderFooterFirstPage)
 
             With Header
-                Dim sHSh As W.Shape
+                Dim shpCur As W.Shape
                 ' Matches are only recorded here and deleted after the loop, so the Shapes
                 ' collection is not changed while it is being enumerated. Both old marks are
                 ' removed even when their check box is off, so applying with one mark unchecked
                 ' removes that mark.
-                For Each sHSh In .Shapes
-                    If sHSh.Name = "Falzmarke" Then bFMExists = True
-                    If sHSh.Name = "Lochmarke" Then bLMExists = True
+                For Each shpCur In .Shapes
+                    If shpCur.Name = "Falzmarke" Then bFMExists = True
+                    If shpCur.Name = "Lochmarke" Then bLMExists = True
                 Next
 
                 If bFMExists Then .Shapes("Falzmarke").Delete()
@@ -358,7 +358,7 @@ Klar:
         If bOK And Not e Is Nothing Then Hide()
     End Sub
 
-    Private Sub btnDelAF_Click(sender As Object, e As EventArgs) Handles btnRemove.Click
+    Private Sub btnRemove_Click(sender As Object, e As EventArgs) Handles btnRemove.Click
         On Error Resume Next
         If CheckLicenses() Then Exit Sub
 
@@ -430,7 +430,7 @@ Klar:
 
     Private Sub btnSetDefaultValues_Click(sender As Object, e As EventArgs) Handles btnSetDefaultValues.Click
         Dim xTop As Single
-        Dim xLeft As Single
+        Dim xLMOben As Single
         Dim xPageWidth As Single
         Dim xPageHeight As Single
         Dim strTmp As String
@@ -473,8 +473,8 @@ Klar:
 
         ' The value is half the page height, so 29.7 cm gives 14.85 cm. It fills the vertical
         ' position field txtLMOben.
-        xLeft = xPageHeight / 2
-        txtLMOben.Text = Format(xLeft, "0.00")
+        xLMOben = xPageHeight / 2
+        txtLMOben.Text = Format(xLMOben, "0.00")
         txtLMLinks.Text = "0" & strDec & "5"
         txtLMLen.Text = "1" & strDec & "5"
         clLMArt.SelectedIndex = 0

@@ -19,7 +19,7 @@ Partial Public Class frmFLAss
         ' the registry. It must be reset at the end of Load, or later changes will never be saved.
         Startup = True
         Dim j As Integer, strTeil1 As String
-        Dim ItemPPQ As KryptonListItem
+        Dim lstItem As KryptonListItem
         Dim sngWert As Single
         ' The navigator fills the panel with equal left and right margins and ends above the logo.
         regMain.Width = pnlMain.Width - (regMain.Left * 2)
@@ -78,9 +78,9 @@ Partial Public Class frmFLAss
 
             With clFMArt
                 For j = 1 To 7
-                    ItemPPQ = New KryptonListItem(" Art " & j)
-                    ItemPPQ.Image = ilIcons.Images("Art" & j)
-                    .Items.Add(ItemPPQ)
+                    lstItem = New KryptonListItem(" Art " & j)
+                    lstItem.Image = ilIcons.Images("Art" & j)
+                    .Items.Add(lstItem)
                 Next
             End With
             CloneComboBox(clFMArt, clLMArt)
@@ -96,14 +96,14 @@ Partial Public Class frmFLAss
                 ' order. Stored FMDicke/LMDicke indices refer to this order.
                 For Each strTeil1 In ilIcons.Images.Keys
                     If strTeil1.StartsWith("Dicke") Then
-                        ItemPPQ = New KryptonListItem("")
-                        ItemPPQ.Image = ilIcons.Images(strTeil1)
+                        lstItem = New KryptonListItem("")
+                        lstItem.Image = ilIcons.Images(strTeil1)
                         ' The last three characters become a digit, the decimal separator and two
                         ' digits. For example, key suffix "075" with strDec "," shows " 0,75".
                         strTeil1 = Strings.Right(strTeil1, 3)
                         strTeil1 = " " & Strings.Left(strTeil1, 1) & strDec & Strings.Right(strTeil1, 2)
-                        ItemPPQ.ShortText = strTeil1
-                        .Items.Add(ItemPPQ)
+                        lstItem.ShortText = strTeil1
+                        .Items.Add(lstItem)
                     End If
                 Next
             End With
@@ -199,7 +199,7 @@ Partial Public Class frmFLAss
     Sub FillDefList(ByVal strEntry As String)
         On Error Resume Next
         Dim i As Integer, intSelection As Integer = -1
-        Dim ItemPPQ As KryptonListItem
+        Dim lstItem As KryptonListItem
         Dim strTeil As String
         With clDefinitions
             .Items.Clear()
@@ -208,8 +208,8 @@ Partial Public Class frmFLAss
                 ' Asc fails on an empty string, hence the check. A name starting with character 0
                 ' is shown as "???".
                 If strTeil <> "" Then If Asc(strTeil) = 0 Then strTeil = "???"
-                ItemPPQ = New KryptonListItem(strTeil)
-                .Items.Add(ItemPPQ)
+                lstItem = New KryptonListItem(strTeil)
+                .Items.Add(lstItem)
                 If strTeil = strEntry Then intSelection = i - 1
             Next
             If intSelection = -1 Then intSelection = 0

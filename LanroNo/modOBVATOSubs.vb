@@ -387,17 +387,17 @@ Module modOBVATOSubs
         End If
     End Function
     Public Function AdjustedPath(ByVal str As String, ByVal ctrl As System.Windows.Forms.Control) As String
-        Dim wSTest As Integer, lStart As Integer, lEnd As Integer
+        Dim wCut As Integer, lStart As Integer, lEnd As Integer
         Dim cut As String = "[...]"
 
         On Error Resume Next
 
-        wSTest = GetTextWidth(cut, ctrl)
-        If (GetTextWidth(str, ctrl) + wSTest) > (ctrl.Width - 25) Then
+        wCut = GetTextWidth(cut, ctrl)
+        If (GetTextWidth(str, ctrl) + wCut) > (ctrl.Width - 25) Then
             lStart = Len(str) \ 2 - 2
             lEnd = Len(str) \ 2 - 2
             Dim tmpstr As String = str
-            Do While (GetTextWidth(tmpstr, ctrl) + wSTest) > (ctrl.Width - 25)
+            Do While (GetTextWidth(tmpstr, ctrl) + wCut) > (ctrl.Width - 25)
                 lStart = lStart - 1
                 lEnd = lEnd - 1
                 tmpstr = Left$(tmpstr, lStart) & cut & Right$(tmpstr, lEnd)
@@ -743,23 +743,23 @@ Module modOBVATOSubs
         R = EnableMenuItem(R, SC_CLOSE, MF_GRAYED)
     End Sub
     Public Function QuickSortStrings(ByVal arrStrings() As String, ByVal Low As Integer, ByVal High As Integer) As Boolean
-        Dim temp, list As Object
+        Dim temp, pivot As Object
         Dim i, j As Integer
 
         If High > Low Then
-            list = arrStrings((Low + High) \ 2)
+            pivot = arrStrings((Low + High) \ 2)
             i = Low
             j = High
             While i <= j
-                If arrStrings(i) >= list And arrStrings(j) <= list Then
+                If arrStrings(i) >= pivot And arrStrings(j) <= pivot Then
                     temp = arrStrings(i)
                     arrStrings(i) = arrStrings(j)
                     arrStrings(j) = temp
                     i = i + 1
                     j = j - 1
                 Else
-                    If arrStrings(i) < list Then i = i + 1
-                    If arrStrings(j) > list Then j = j - 1
+                    If arrStrings(i) < pivot Then i = i + 1
+                    If arrStrings(j) > pivot Then j = j - 1
                 End If
             End While
             If Not QuickSortStrings(arrStrings, Low, j) Then Return False

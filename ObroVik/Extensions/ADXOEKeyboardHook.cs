@@ -62,7 +62,7 @@ namespace ObroVik.Extensions
                         (Key == Keys.Delete) ||
                         (Key == Keys.Insert)
                         );
-                    bool		lNeddCheck				=	lMenuKey || lShiftKey || lCtrlKey || (lFunctionKey);
+                    bool		lNeedCheck				=	lMenuKey || lShiftKey || lCtrlKey || (lFunctionKey);
 
                     if (Key == Keys.Menu)
                     {
@@ -71,7 +71,7 @@ namespace ObroVik.Extensions
                     }
                     else
                     {
-                        if (lNeddCheck)
+                        if (lNeedCheck)
                         {
                             lockMessage		=	PreProcessCustomKey(wParam.ToInt32(), unchecked((int)lParam.ToInt64()), lMenuKey);
                             if (!lockMessage && !fParent.HookAlreadyExists)		SendKeyToHandle(fParent.LoseFocusHandle, wParam.ToInt32(), unchecked((int)lParam.ToInt64()));

@@ -15,7 +15,7 @@ namespace ObroVik.Extensions
     #endregion
 
     // private
-    internal Keys[] webBrowserIngnoredKeys = {Keys.Back, Keys.Left, Keys.Right, Keys.Up, Keys.Down, Keys.End, Keys.Home, Keys.PageUp, Keys.PageDown, Keys.Delete, Keys.Enter, Keys.Tab};
+    internal Keys[] webBrowserIgnoredKeys = {Keys.Back, Keys.Left, Keys.Right, Keys.Up, Keys.Down, Keys.End, Keys.Home, Keys.PageUp, Keys.PageDown, Keys.Delete, Keys.Enter, Keys.Tab};
     private ADXOLHook fParent;
 
     #region Constructor
@@ -47,7 +47,7 @@ namespace ObroVik.Extensions
       if (webBrowser != null && this.AuditKeys[key].State == AuditKeyState.csPressed)
       {
         webBrowser.PreProcessControlMessage(ref m);
-        processed =  Array.IndexOf(webBrowserIngnoredKeys, key) >= 0 || CopyPasteOperation;
+        processed =  Array.IndexOf(webBrowserIgnoredKeys, key) >= 0 || CopyPasteOperation;
       }
 
       return processed;

@@ -60,18 +60,18 @@ namespace ObroVik.Extensions
                         !(Key == Keys.ShiftKey);
                     bool		lCtrlKey		=	AuditKeys[Keys.ControlKey].State == AuditKeyState.csPressed &&
                         !(Key == Keys.ControlKey);
-                    bool		lManySimplKeys	=	lMenuKey && !lShiftKey && !lCtrlKey;			
+                    bool		lAltOnly	=	lMenuKey && !lShiftKey && !lCtrlKey;			
                     bool		lFunctionKey	=	(
                         ((Key >= Keys.F1) && (Key <= Keys.F24)) ||
                         (Key == Keys.Delete) ||
                         (Key == Keys.Insert)
                         );
-                    bool		lNeddCheck		=	lMenuKey || lShiftKey || lCtrlKey || (lFunctionKey);
+                    bool		lNeedCheck		=	lMenuKey || lShiftKey || lCtrlKey || (lFunctionKey);
 
-                    bool		lNedCheck2		=	((int)Key >= (int)Keys.D0) && ((int)Key <= (int)Keys.Z) &&
-                        lManySimplKeys;
+                    bool		lAltLetter		=	((int)Key >= (int)Keys.D0) && ((int)Key <= (int)Keys.Z) &&
+                        lAltOnly;
 
-                    if ((lNeddCheck || lNedCheck2) && (FormHandle != IntPtr.Zero) )
+                    if ((lNeedCheck || lAltLetter) && (FormHandle != IntPtr.Zero) )
                     {
                         lockMessage = PreProcessCustomKey(wParam.ToInt32(), unchecked((int)lParam.ToInt64()), lMenuKey);
                     }

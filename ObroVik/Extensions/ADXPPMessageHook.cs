@@ -79,11 +79,11 @@ namespace ObroVik.Extensions
                         case (int)WindowsMessages.WM_KILLFOCUS:
                             if ((fParent.HostVersion == OBDELIXHostVersion.v2007) || (fParent.HostVersion == OBDELIXHostVersion.v2010))
                             {
-                                string tst	=	WindowsAPI.GetClassName(msg.hWnd) ;
-                                if (tst == "NetUIHWND")
+                                string lClassName	=	WindowsAPI.GetClassName(msg.hWnd) ;
+                                if (lClassName == "NetUIHWND")
                                 {
-                                    tst	=	WindowsAPI.GetClassName(WindowsAPI.GetParent(msg.hWnd));
-                                    if (tst == "NUIPane")
+                                    lClassName	=	WindowsAPI.GetClassName(WindowsAPI.GetParent(msg.hWnd));
+                                    if (lClassName == "NUIPane")
                                     {
                                         fParent.MenuActive	=	false;
                                         if	(Utils.IsObdelixFormHandle(LastFocus, ref lcurrentForm))
@@ -92,11 +92,11 @@ namespace ObroVik.Extensions
                                 }
                                 else
                                 {
-                                    tst	=	WindowsAPI.GetClassName(msg.wParam) ;
-                                    if (tst == "NetUIHWND")
+                                    lClassName	=	WindowsAPI.GetClassName(msg.wParam) ;
+                                    if (lClassName == "NetUIHWND")
                                     {
-                                        tst	=	WindowsAPI.GetClassName(WindowsAPI.GetParent(msg.wParam));
-                                        if (tst == "NUIPane")
+                                        lClassName	=	WindowsAPI.GetClassName(WindowsAPI.GetParent(msg.wParam));
+                                        if (lClassName == "NUIPane")
                                         {
                                             fParent.MenuActive	=	true;
                                             LastFocus	=	msg.hWnd;

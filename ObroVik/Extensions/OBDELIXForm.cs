@@ -427,7 +427,7 @@ namespace ObroVik.Extensions
             rctBorder.Inflate(-nIndentSize, -nIndentSize);
             Region grRgn = new Region(WindowsAPI.GetNetRect(wndRect));
             SolidBrush bBrush = new SolidBrush(fill);
-            Pen ben = new Pen(border);
+            Pen pen = new Pen(border);
 
             try
             {
@@ -436,27 +436,27 @@ namespace ObroVik.Extensions
 
                 Rectangle elRect = new Rectangle(wndRect.Left, wndRect.Top, wndRect.Right - wndRect.Left - 1,
                     wndRect.Bottom - wndRect.Top - 1);
-                grObject.DrawRectangle(ben, elRect);
+                grObject.DrawRectangle(pen, elRect);
 
                 elRect = new Rectangle(rctBorder.Left - 1, rctBorder.Top - 1, rctBorder.Width + 1,
                     rctBorder.Height + 1);
-                grObject.DrawRectangle(ben, elRect);
+                grObject.DrawRectangle(pen, elRect);
                 if (fHostVersion == (int)OBDELIXVersionSupport.OLxp ||
                     fHostVersion == (int)OBDELIXVersionSupport.OL2003)
                 {
-                    ben.Color = Color.White;
+                    pen.Color = Color.White;
                     elRect = new Rectangle(wndRect.Left, wndRect.Top, wndRect.Right - wndRect.Left - 1,
                         wndRect.Bottom - wndRect.Top - 1);
                     elRect.Inflate(-1, -1);
-                    grObject.DrawRectangle(ben, elRect);
+                    grObject.DrawRectangle(pen, elRect);
                     elRect.Inflate(-3, -3);
-                    grObject.DrawRectangle(ben, elRect);
+                    grObject.DrawRectangle(pen, elRect);
                 }
             }
             finally
             {
-                if (ben != null)
-                    ben.Dispose();
+                if (pen != null)
+                    pen.Dispose();
                 if (bBrush != null)
                     bBrush.Dispose();
                 if (grRgn != null)
@@ -711,7 +711,7 @@ namespace ObroVik.Extensions
                 {
                     fInjected = false;
                     bool needRefreshChild = false;
-                    int EnableParent;
+                    int setLatestProcResult;
                     if((int) ObdelixHandle == 0)
                     {
                         return;
@@ -744,11 +744,11 @@ namespace ObroVik.Extensions
 
                             if (!fContainerPane.ConnectController() && needRefreshChild)
                             {
-                                EnableParent =
+                                setLatestProcResult =
                                     (int)
                                     SendMessageToAppWindowWithOldWindowProc((int) SubclassMessages.msgSetLatestProc,
                                                                             fAppWindow.NewWindowProc);
-                                if (EnableParent != WindowsAPI.SUCCESSCODE)
+                                if (setLatestProcResult != WindowsAPI.SUCCESSCODE)
                                 {
                                     fAppWindow.SetNewWindowProc();
                                 }
@@ -781,17 +781,17 @@ namespace ObroVik.Extensions
                     try
                     {
                         InitFormParamStructure();
-                        int const1 = -1;
+                        int formIndex = -1;
                         if (fContainer != null)
                         {
-                            const1 = fContainer.GetIndex(FormParam);
+                            formIndex = fContainer.GetIndex(FormParam);
                         }
                         SendFormContainer((int) SubclassMessages.msgDeleteForm, fFormRegion.State);
                         if (fInjected)
                         {
                             int result = (int) SendFormContainer((int) SubclassMessages.msgGetContainerForm, fFormRegion.State);
-		                    bool cond4 = result == Utils.obdelixMessage_IsContainer;
-                            if (!cond4)
+		                    bool isContainer = result == Utils.obdelixMessage_IsContainer;
+                            if (!isContainer)
                             {
                                 if (fAppWindow.CurrentProcEqualMyNewProc())
                                 {
@@ -809,8 +809,8 @@ namespace ObroVik.Extensions
                             {
                                 if (fContainer.Count > 0)
                                 {
-                                    if (const1 < fContainer.Count)
-                                        ObdelixExtract(const1);
+                                    if (formIndex < fContainer.Count)
+                                        ObdelixExtract(formIndex);
                                     else
                                         ObdelixExtract(0);
 
@@ -868,11 +868,11 @@ namespace ObroVik.Extensions
                                                                       IntPtr.Zero, ref fAppWindow.OldWindowProc);
                 if (result == WindowsAPI.SUCCESSCODE)
                 {
-                    int const1 = (int) SendMessageWithNewAndOldWindowProc(fAppWindow.Handle,
+                    int setNewProcResult = (int) SendMessageWithNewAndOldWindowProc(fAppWindow.Handle,
                                                                           (int) SubclassMessages.msgSetNewProc,
                                                                           fAppWindow.NewWindowProc,
                                                                           ref containerForm.Param.NewWindowProc);
-                    if (const1 != WindowsAPI.SUCCESSCODE)
+                    if (setNewProcResult != WindowsAPI.SUCCESSCODE)
                     {
                         CallWindowProcWithMainPos(containerForm.Param.NewWindowProc, fAppWindow.Handle,
                                                   (int) SubclassMessages.msgSetMainPos, ref fAppWindow.MainPos);
@@ -894,9 +894,9 @@ namespace ObroVik.Extensions
                                                                             IntPtr.Zero) != WindowsAPI.SUCCESSCODE)
                             newMode = ObdelixInternalRegionState.ssNormal;
                     }
-                    int result1 = (int) SendFormContainer((int) SubclassMessages.msgSetContainer, newMode);
+                    int setContainerResult = (int) SendFormContainer((int) SubclassMessages.msgSetContainer, newMode);
 
-                    if (result1 == WindowsAPI.SUCCESSCODE)
+                    if (setContainerResult == WindowsAPI.SUCCESSCODE)
                     {
                         fInjected = false;
                         HideOfTop();
@@ -1039,12 +1039,12 @@ namespace ObroVik.Extensions
         {
             int Result = FormRegion.Size;
             int headerHeight = 0;
-            OBDELIXRect offset2;
-	        offset2 = new OBDELIXRect();
+            OBDELIXRect paneOffset;
+	        paneOffset = new OBDELIXRect();
 
             if (fContainerPane != null)
             {          
-                offset2 = fContainerPane.PaneOffset;
+                paneOffset = fContainerPane.PaneOffset;
 		        if (IsHeaderVisible())
                     headerHeight = fContainerPane.HeaderHeight;
             }
@@ -1053,11 +1053,11 @@ namespace ObroVik.Extensions
             {
                 case OBDELIXWindowLayout.DockLeft:
                 case OBDELIXWindowLayout.DockRight:
-                    Result = Result + offset2.Left + offset2.Right;
+                    Result = Result + paneOffset.Left + paneOffset.Right;
 				    break;
                 case OBDELIXWindowLayout.DockTop:
                 case OBDELIXWindowLayout.DockBottom:
-                    Result = Result + offset2.Top + offset2.Bottom + headerHeight;
+                    Result = Result + paneOffset.Top + paneOffset.Bottom + headerHeight;
                     break;
             }
 
@@ -1355,50 +1355,50 @@ namespace ObroVik.Extensions
         {
 		    if (fFormRegion != null)
                 fFormRegion.Initialize();
-		    int Offset1 = 0;
+		    int headerOffset = 0;
             int result = (int)SubclassMessages.msgRedesignSupport.SendMessage(
                     ContainerHandle, (IntPtr)(int)ObdelixRedesignSupportVersion.adrsVersion2, IntPtr.Zero);
 
             if (result == WindowsAPI.SUCCESSCODE)
             {
-                Offset1 = fContainerPane.HeaderHeight;
+                headerOffset = fContainerPane.HeaderHeight;
             }
             
-		    OBDELIXRect offset2 = fContainerPane.PaneOffset;
+		    OBDELIXRect paneOffset = fContainerPane.PaneOffset;
 		    WindowsAPI.WINDOWPOS ASDKFloatingPos = FloatingPos;
 		    try
             {
 		        switch(fObdelixLayout)
                 {
                     case OBDELIXWindowLayout.Left:
-                        ASDKFloatingPos.x = ASDKFloatingPos.x + Offset1 + offset2.Left;
+                        ASDKFloatingPos.x = ASDKFloatingPos.x + headerOffset + paneOffset.Left;
                         ASDKFloatingPos.x = ASDKFloatingPos.x - 1;
                         ASDKFloatingPos.cx = UserWidth + 12;
-                        ASDKFloatingPos.y = ASDKFloatingPos.y + offset2.Top;
-                        ASDKFloatingPos.cy = ASDKFloatingPos.cy - (offset2.Top + offset2.Bottom);
+                        ASDKFloatingPos.y = ASDKFloatingPos.y + paneOffset.Top;
+                        ASDKFloatingPos.cy = ASDKFloatingPos.cy - (paneOffset.Top + paneOffset.Bottom);
 					    break;
                     case OBDELIXWindowLayout.Right:
                         ASDKFloatingPos.x = ASDKFloatingPos.x + ASDKFloatingPos.cx - 
-                            (UserWidth + 12) - Offset1 - offset2.Right;
+                            (UserWidth + 12) - headerOffset - paneOffset.Right;
                         ASDKFloatingPos.x = ASDKFloatingPos.x + 1;
                         ASDKFloatingPos.cx = UserWidth + 12;
-                        ASDKFloatingPos.y = ASDKFloatingPos.y + offset2.Top;
-                        ASDKFloatingPos.cy = ASDKFloatingPos.cy - (offset2.Top + offset2.Bottom);
+                        ASDKFloatingPos.y = ASDKFloatingPos.y + paneOffset.Top;
+                        ASDKFloatingPos.cy = ASDKFloatingPos.cy - (paneOffset.Top + paneOffset.Bottom);
 					    break;
                     case OBDELIXWindowLayout.Top:
-                        ASDKFloatingPos.y = ASDKFloatingPos.y + Offset1 + offset2.Top;
+                        ASDKFloatingPos.y = ASDKFloatingPos.y + headerOffset + paneOffset.Top;
                         ASDKFloatingPos.y = ASDKFloatingPos.y - 1;
                         ASDKFloatingPos.cy = UserHeight + 12;
-                        ASDKFloatingPos.x = ASDKFloatingPos.x + offset2.Left;
-                        ASDKFloatingPos.cx = ASDKFloatingPos.cx - (offset2.Left + offset2.Right);
+                        ASDKFloatingPos.x = ASDKFloatingPos.x + paneOffset.Left;
+                        ASDKFloatingPos.cx = ASDKFloatingPos.cx - (paneOffset.Left + paneOffset.Right);
 					    break;
                     case OBDELIXWindowLayout.Bottom:
                         ASDKFloatingPos.y = ASDKFloatingPos.y + ASDKFloatingPos.cy -
-                            (UserHeight + 12) - Offset1 - offset2.Bottom;
+                            (UserHeight + 12) - headerOffset - paneOffset.Bottom;
                         ASDKFloatingPos.y = ASDKFloatingPos.y + 1;
                         ASDKFloatingPos.cy = UserHeight + 12;
-                        ASDKFloatingPos.x = ASDKFloatingPos.x + offset2.Left;
-                        ASDKFloatingPos.cx = ASDKFloatingPos.cx - (offset2.Left + offset2.Right);
+                        ASDKFloatingPos.x = ASDKFloatingPos.x + paneOffset.Left;
+                        ASDKFloatingPos.cx = ASDKFloatingPos.cx - (paneOffset.Left + paneOffset.Right);
 					    break;
                 }
 

@@ -103,9 +103,9 @@ namespace ObroVik.Extensions {
       WindowsAPI.POINT p;
       WindowsAPI.GetCursorPos(out p);
       IntPtr wp = WindowsAPI.WindowFromPoint(p);
-      uint processIDHandle = 0;
-      WindowsAPI.GetWindowThreadProcessId(wp, out processIDHandle);
-      this.MouseLeave = processIDHandle != this.processID ;
+      uint windowProcessId = 0;
+      WindowsAPI.GetWindowThreadProcessId(wp, out windowProcessId);
+      this.MouseLeave = windowProcessId != this.processID ;
     }
   }
 

@@ -449,11 +449,11 @@ namespace ObroVik.Extensions
 				{
 					IntPtr	mainExplorerWindow	=	IntPtr.Zero;
 					
-					IntPtr	lMeleh	=	WindowsAPI.GetParent(lHandle);
-					while (lMeleh != WindowsAPI.GetDesktopWindow() && (int)lMeleh > 0)
+					IntPtr	lParent	=	WindowsAPI.GetParent(lHandle);
+					while (lParent != WindowsAPI.GetDesktopWindow() && (int)lParent > 0)
 					{
-						mainExplorerWindow	=	lMeleh;
-						lMeleh				=	WindowsAPI.GetParent(mainExplorerWindow);
+						mainExplorerWindow	=	lParent;
+						lParent				=	WindowsAPI.GetParent(mainExplorerWindow);
 					}
 				
 					if	((int)mainExplorerWindow > 0) 

@@ -45,11 +45,11 @@ namespace ObroVik.Extensions {
     }
 
     public OBDELIXKeyboardHook(IntPtr HandleWindowOfThread) {
-      uint processIDHandle;
-      int threadHandle = (int)WindowsAPI.GetWindowThreadProcessId(HandleWindowOfThread, out processIDHandle);
+      uint processId;
+      int threadId = (int)WindowsAPI.GetWindowThreadProcessId(HandleWindowOfThread, out processId);
       this.ObdelixKeyEventPtr = Marshal.AllocHGlobal(Marshal.SizeOf(this.obdelixKeyEvent));
       this.CallbackDelegate = new WindowsAPI.HookProc(this.CallbackFunction);
-      this.HookHandle = WindowsAPI.SetWindowsHookEx(WindowsAPI.HookType.WH_KEYBOARD, this.CallbackDelegate, IntPtr.Zero, threadHandle);
+      this.HookHandle = WindowsAPI.SetWindowsHookEx(WindowsAPI.HookType.WH_KEYBOARD, this.CallbackDelegate, IntPtr.Zero, threadId);
     }
 
     public virtual void Dispose() {

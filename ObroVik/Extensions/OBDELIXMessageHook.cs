@@ -13,11 +13,11 @@ namespace ObroVik.Extensions {
     }
 
     public OBDELIXMessageHook(IntPtr HandleWindowOfThread) {
-      uint processIDHandle;
-      int threadHandle = (int)WindowsAPI.GetWindowThreadProcessId(HandleWindowOfThread, out processIDHandle);
+      uint processId;
+      int threadId = (int)WindowsAPI.GetWindowThreadProcessId(HandleWindowOfThread, out processId);
       this.CallbackDelegate = new WindowsAPI.HookProc(this.CallbackFunction);
       this.HookHandle = WindowsAPI.SetWindowsHookEx(WindowsAPI.HookType.WH_CALLWNDPROC,
-        this.CallbackDelegate, IntPtr.Zero, threadHandle);
+        this.CallbackDelegate, IntPtr.Zero, threadId);
     }
 
     public virtual void Dispose() {

@@ -15,11 +15,11 @@ namespace ObroVik.Extensions {
     }
 
     public OBDELIXMessageRetHook(IntPtr HandleWindowOfThread) {
-      uint processIDHandle;
-      int threadHandle = (int)WindowsAPI.GetWindowThreadProcessId(HandleWindowOfThread, out processIDHandle);
+      uint processId;
+      int threadId = (int)WindowsAPI.GetWindowThreadProcessId(HandleWindowOfThread, out processId);
       this.CallbackDelegate = new WindowsAPI.HookProc(this.CallbackFunction);
       this.HookHandle = WindowsAPI.SetWindowsHookEx(
-        WindowsAPI.HookType.WH_CALLWNDPROCRET, this.CallbackDelegate, IntPtr.Zero, threadHandle);
+        WindowsAPI.HookType.WH_CALLWNDPROCRET, this.CallbackDelegate, IntPtr.Zero, threadId);
     }
 
     public void Dispose() {

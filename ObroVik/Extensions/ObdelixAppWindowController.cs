@@ -252,32 +252,32 @@ namespace ObroVik.Extensions
 					{
 						if (fAppWindow != null) fAppWindow.MainPos = lrParam;
 						fSizing = true;
-						WindowsAPI.RECT MNV_ClientRect;
-						WindowsAPI.SetRectEmpty(out MNV_ClientRect);
-						IntPtr MNV_PTR = Marshal.AllocHGlobal(Marshal.SizeOf(MNV_ClientRect));
-						Marshal.StructureToPtr(MNV_ClientRect, MNV_PTR, false);
-						if (SubclassMessages.msgNegotiateWindowPane.SendMessage(fPaneHandle, (IntPtr)(int)AppNegotiateFunctionCode.GetReservedRect, MNV_PTR) == (IntPtr)1)
+						WindowsAPI.RECT ReservedRect;
+						WindowsAPI.SetRectEmpty(out ReservedRect);
+						IntPtr ReservedRectPtr = Marshal.AllocHGlobal(Marshal.SizeOf(ReservedRect));
+						Marshal.StructureToPtr(ReservedRect, ReservedRectPtr, false);
+						if (SubclassMessages.msgNegotiateWindowPane.SendMessage(fPaneHandle, (IntPtr)(int)AppNegotiateFunctionCode.GetReservedRect, ReservedRectPtr) == (IntPtr)1)
 						{
-							MNV_ClientRect = (WindowsAPI.RECT)Marshal.PtrToStructure(MNV_PTR, typeof(WindowsAPI.RECT));
+							ReservedRect = (WindowsAPI.RECT)Marshal.PtrToStructure(ReservedRectPtr, typeof(WindowsAPI.RECT));
 							WindowsAPI.RECT OldAppClientRect;
 							WindowsAPI.SetRectEmpty(out OldAppClientRect);
 							WindowsAPI.WindowPosToRect(lrParam, ref OldAppClientRect);
 							if (! WindowsAPI.EqualRect(ref fPreviewAreaRect, ref OldAppClientRect))
 							{
-								lrParam.x = lrParam.x + MNV_ClientRect.Left;
-								lrParam.y = lrParam.y + MNV_ClientRect.Top;
-								lrParam.cx = lrParam.cx - (MNV_ClientRect.Left + MNV_ClientRect.Right);
-								lrParam.cy = lrParam.cy - (MNV_ClientRect.Top + MNV_ClientRect.Bottom);
+								lrParam.x = lrParam.x + ReservedRect.Left;
+								lrParam.y = lrParam.y + ReservedRect.Top;
+								lrParam.cx = lrParam.cx - (ReservedRect.Left + ReservedRect.Right);
+								lrParam.cy = lrParam.cy - (ReservedRect.Top + ReservedRect.Bottom);
 								WindowsAPI.WindowPosToRect(lrParam, ref fPreviewAreaRect);
 								fFullClientAreaRect = OldAppClientRect;
 							}
 							ScreenRect = fPreviewAreaRect;
-							IntPtr MNV_PTR_2 = Marshal.AllocHGlobal(Marshal.SizeOf(ScreenRect));
-							Marshal.StructureToPtr(ScreenRect, MNV_PTR_2, false);
-							SubclassMessages.msgNegotiateWindowPane.SendMessage(fPaneHandle, (IntPtr)(int)AppNegotiateFunctionCode.PlaceWindowAdjacentToRect, MNV_PTR_2);
-							Marshal.FreeHGlobal(MNV_PTR_2);
+							IntPtr PreviewRectPtr = Marshal.AllocHGlobal(Marshal.SizeOf(ScreenRect));
+							Marshal.StructureToPtr(ScreenRect, PreviewRectPtr, false);
+							SubclassMessages.msgNegotiateWindowPane.SendMessage(fPaneHandle, (IntPtr)(int)AppNegotiateFunctionCode.PlaceWindowAdjacentToRect, PreviewRectPtr);
+							Marshal.FreeHGlobal(PreviewRectPtr);
 						}
-						Marshal.FreeHGlobal(MNV_PTR);
+						Marshal.FreeHGlobal(ReservedRectPtr);
 						Marshal.StructureToPtr(lrParam, lParam, false);
 						fSizing = false;
 					}

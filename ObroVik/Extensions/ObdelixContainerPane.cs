@@ -1749,13 +1749,13 @@ namespace ObroVik.Extensions
 			}
 		}
 
-		internal void DrawPaneButton(Graphics dc, Rectangle btnRect, ObdelixTaskPanePreset presset, int btnImage, 
+		internal void DrawPaneButton(Graphics dc, Rectangle btnRect, ObdelixTaskPanePreset preset, int btnImage, 
 			ObdelixTaskPaneButtonState state, DockStyle style)
 		{
 			if(btnRect.IsEmpty) return;
 			if(ThemeResourceBitmapT == null) return;
 			Point tmpP = new Point((int)ThemeIndex*2, 90);
-			if(presset == ObdelixTaskPanePreset.tpsDefault) tmpP.Y = 120;
+			if(preset == ObdelixTaskPanePreset.tpsDefault) tmpP.Y = 120;
 			int btnIndex = 30;
 			if(ThemeIndex == ThemeColorIndex.Office2010_Black) btnIndex = 160;
 			int offset = 17*btnImage;

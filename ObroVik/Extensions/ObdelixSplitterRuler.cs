@@ -59,7 +59,7 @@ namespace ObroVik.Extensions
 		/// </summary>
 		/// <param name="ASplitPos">Splitter position</param>
 		/// <returns>boolean</returns>
-		internal bool VerifyConstrains(Point ASplitPos)
+		internal bool VerifyConstraints(Point ASplitPos)
 		{
 			bool result = true;
 			if (this.fOwner.ObdelixControl != null)
@@ -162,7 +162,7 @@ namespace ObroVik.Extensions
 			if (Param == 1 && this.fMouseDown && this.fSplitMove) 
 			{
 				Point ASplitPos = new Point(mousePt.X - this.fDownPos.X, mousePt.Y - this.fDownPos.Y);
-				if (this.VerifyConstrains(ASplitPos)) 
+				if (this.VerifyConstraints(ASplitPos)) 
 				{
 					if (!(this.fSplitMotion == ObdelixSplitMotion.dragging)) 
 					{

@@ -704,12 +704,12 @@ namespace ObroVik.Extensions {
 			try 
 			{
 				IntPtr DC = IntPtr.Zero;
-				IntPtr hBrushOld = IntPtr.Zero;
+				IntPtr hollowBrush = IntPtr.Zero;
 
 				DC = WindowsAPI.GetWindowDC(WinHandle);
-				hBrushOld = WindowsAPI.GetStockObject(WindowsAPI.HOLLOW_BRUSH);
+				hollowBrush = WindowsAPI.GetStockObject(WindowsAPI.HOLLOW_BRUSH);
 
-				IntPtr oldBrush = WindowsAPI.SelectObject(DC, hBrushOld);
+				IntPtr oldBrush = WindowsAPI.SelectObject(DC, hollowBrush);
 				IntPtr oldPen = IntPtr.Zero;
 				IntPtr penrect = IntPtr.Zero;
 				WindowsAPI.RECT Rect;

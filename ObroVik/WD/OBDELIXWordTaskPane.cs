@@ -542,14 +542,14 @@ namespace ObroVik.WD
 			{
 				ObdelixItemType itemType = ObdelixItemType.WDMain;
 
-                nint iHostHandle = fAppWindowProperty.WindowHandle;
-                if (iHostHandle != IntPtr.Zero)
+                nint iWindowHandle = fAppWindowProperty.WindowHandle;
+                if (iWindowHandle != IntPtr.Zero)
 				{
 					ObdelixDragItemParams di = new ObdelixDragItemParams();
 					di.Disabled = false;
 					di.DragLayout = dragWindowLayouts;
 					di.ItemType = itemType;
-					di.ItemHandle = iHostHandle;
+					di.ItemHandle = iWindowHandle;
                     di.Reserved = IntPtr.Zero;
                     ADragItems.Add(di);
 				}

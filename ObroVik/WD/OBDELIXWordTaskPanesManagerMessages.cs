@@ -20,8 +20,7 @@ namespace ObroVik.WD {
 
 		public override IntPtr ProcessMessage(IntPtr wParam, IntPtr lParam) {
 			if (this.formsManager != null) {
-				IntPtr pRegs = wParam;
-				this.formsManager.DoRegionCloseButtonClick(pRegs);
+				this.formsManager.DoRegionCloseButtonClick(wParam);
 				return IntPtr.Zero;
 			}
 
@@ -48,8 +47,7 @@ namespace ObroVik.WD {
 
 		public override IntPtr ProcessMessage(IntPtr wParam, IntPtr lParam) {
 			if (this.formsManager != null) {
-				IntPtr pRegs = wParam;
-				this.formsManager.DoCheckMayBeViewWasChangedMessage(pRegs);
+				this.formsManager.DoCheckMayBeViewWasChangedMessage(wParam);
 				return IntPtr.Zero;
 			}
 

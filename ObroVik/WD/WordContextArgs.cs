@@ -173,12 +173,12 @@ namespace ObroVik.WD
           ObdelixItemType.OlEnvelopeCommandBarForWordInspectorPreviwControl,
           HostHandle);
 
-      bool EmailVisible = 
+      bool EnvelopeHidden = 
         (OlInspectorWnd == IntPtr.Zero || OlInspectorWnd != IntPtr.Zero &&
         !WindowsAPI.IsWindowVisible(OlInspectorWnd));
 
 
-      if (EmailVisible)
+      if (EnvelopeHidden)
       {
         documentType = WordDocumentType.Standard;
       }

@@ -98,8 +98,8 @@ Public Class DialogTests
                              enabled.Add(Find(m, "clPapersize").Enabled)
                          End Sub)
             End Sub)
-        Assert.Equal(Cm("A4 (21.0*29.7)") & " " & vbCrLf & "auf Drucker: Testdrucker", label)
-        Assert.Equal(Cm("A4 (21.0*29.7)"), selected)
+        Assert.Equal(InCulture("A4 (21.0*29.7)") & " " & vbCrLf & "auf Drucker: Testdrucker", label)
+        Assert.Equal(InCulture("A4 (21.0*29.7)"), selected)
         Assert.Equal({True, False}, enabled)
     End Sub
 
@@ -353,11 +353,11 @@ Public Class DialogTests
         Dim list As Object = Find(m, "clPapersize")
         list.Items.Clear()
         For Each s In sizes
-            list.Items.Add(Cm(s))
+            list.Items.Add(InCulture(s))
         Next
     End Sub
 
-    Private Shared Function Cm(size As String) As String
+    Private Shared Function InCulture(size As String) As String
         Return size.Replace(".", Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator)
     End Function
 
