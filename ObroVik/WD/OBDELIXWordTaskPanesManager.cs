@@ -27,7 +27,6 @@ public sealed class OBDELIXWordTaskPanesManager : Component {
 	private ObroVik.Extensions.AddinModuleWrapper addinModuleWrapper = null;
 	private WordApplicationWrapper _wordApplication = null;
 
-	private bool showWindowsInTaskbar = false;
 	private bool showWindowsInTaskbarFlag = false;
 	
 	private OBDELIXWordTaskPanesCollection items = null;
