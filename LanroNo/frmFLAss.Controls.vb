@@ -70,6 +70,8 @@ Partial Public Class frmFLAss
         Dim Tx As String
 
         On Error Resume Next
+        clPrinters.Enabled = obPrinterPaperSize.Checked
+        clPapersize.Enabled = obPrinterPaperSize.Checked
         ' Without printer paper sizes there is nothing to match against, and the label is left as
         ' it is.
         If clPapersize.Items.Count = 0 Then Exit Sub
@@ -96,8 +98,6 @@ Partial Public Class frmFLAss
         Tx = Tx & vbCrLf & "auf Drucker: " & P
 
         lblActDocInfos.Text = Tx
-        clPrinters.Enabled = obPrinterPaperSize.Checked
-        clPapersize.Enabled = obPrinterPaperSize.Checked
         If Startup Then Exit Sub
     End Sub
 
@@ -257,7 +257,8 @@ Partial Public Class frmFLAss
             Dim strTmp As String
             ' From here on, any error jumps to Klar so that the view and ScreenUpdating are
             ' restored. Non-numeric text makes CType throw and ends up at Klar, where the error is
-            ' logged. The old marks are already deleted at that point.
+            ' logged and shown, and the dialog stays open. The old marks are already deleted at
+            ' that point.
             On Error GoTo Klar
             If cbFM.Checked Then
                 ' CType parses with the current culture, which is why the message below names
@@ -345,10 +346,17 @@ Partial Public Class frmFLAss
                     .LockAnchor = -1
                 End With
             End If
-            ' This sound plays only on the success path, because GoTo Klar skips it.
+            ' This sound plays only on the success path, because GoTo Klar skips it. A sound that
+            ' cannot play leaves its swallowed error in Err, and that is no failed insert.
             PlayWave("SystemAsterisk", SND_ASYNC)
+            Err.Clear()
 Klar:
-            If Err.Number <> 0 Then WriteLOG("! DoIt: " & Err.Description)
+            If Err.Number <> 0 Then
+                WriteLOG("! DoIt: " & Err.Description)
+                bOK = False
+                strTmp = IIf(strDec = ",", "Komma ','", "Punkt '.'")
+                MsgBoxEx("Ungültige Werte - Abstände/Längen bitte nur in 'cm' mit " & strTmp & " als Dezimaltrenner eingeben...", Nothing, eIcons.vbExclamation, 0, 0, False, "Ungültige Eingabe:", "", "Diese Meldung nicht mehr anzeigen")
+            End If
             .ScreenUpdating = True
             .ActiveWindow.ActivePane.View.Type = lngVT
             .ActiveWindow.ActivePane.View.SeekView = W.WdSeekView.wdSeekMainDocument

@@ -96,11 +96,15 @@ Public Class DialogTests
                              enabled.Add(Find(m, "clPrinters").Enabled)
                              CType(Find(m, "obActDoc"), RadioButton).PerformClick()
                              enabled.Add(Find(m, "clPapersize").Enabled)
+                             ' A printer without paper sizes: the lists are enabled all the same, so another printer can be chosen.
+                             Papers(m)
+                             CType(Find(m, "obPrinterPaperSize"), RadioButton).PerformClick()
+                             enabled.Add(Find(m, "clPrinters").Enabled)
                          End Sub)
             End Sub)
         Assert.Equal(InCulture("A4 (21.0*29.7)") & " " & vbCrLf & "auf Drucker: Testdrucker", label)
         Assert.Equal(InCulture("A4 (21.0*29.7)"), selected)
-        Assert.Equal({True, False}, enabled)
+        Assert.Equal({True, False, True}, enabled)
     End Sub
 
     <Fact>

@@ -156,11 +156,11 @@ Public Class MarkTests
         End Try
     End Sub
 
-    ''' <summary>Neither ticked: the dialog stays and nothing changes. 0 cm: a hint, the dialog stays. Not a number: logged only, the dialog closes. Both of these last have already removed the old marks.</summary>
+    ''' <summary>Neither ticked: the dialog stays and nothing changes. 0 cm or not a number: a hint, the dialog stays. Both of these last have already removed the old marks.</summary>
     <Theory>
     <InlineData("keine", "", True, "Falzmarke|Lochmarke")>
     <InlineData("0", "Ungültige Werte", True, "")>
-    <InlineData("zehn", "", False, "")>
+    <InlineData("zehn", "Ungültige Werte", True, "")>
     Public Sub InsertChecksStopBeforeAddingMarks(oben As String, hint As String, staysOpen As Boolean, remaining As String)
         TestHost.ResetSettings()
         Dim host = TestHost.Start()
