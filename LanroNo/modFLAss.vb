@@ -131,6 +131,7 @@ Module modFLAss
 
 err_LoadData:
         RegError("FLAss", "Module: modulFLAss; Sub: LoadDATA")
+        If intFile <> 0 Then FileClose(intFile)
     End Sub
 
     '==========================================================[.SaveData]
@@ -167,6 +168,7 @@ err_LoadData:
 
 err_SaveData:
         RegError("FLAss", "Module: modulFLAss; Sub: SaveDATA")
+        If intFile <> 0 Then FileClose(intFile)
     End Sub
 
     '==========================================================[.DelMarks]
@@ -181,12 +183,14 @@ err_SaveData:
         bFMExists = False
         bLMExists = False
         Dim bHdrDiffFirst As Boolean
+        Dim bHdrSaved As Boolean = False
 
         With gobjWord
             .ScreenUpdating = False
             ' Remembered so the section's setting can be restored after the first-page header has
             ' been reached.
             bHdrDiffFirst = .ActiveDocument.Sections.Item(1).PageSetup.DifferentFirstPageHeaderFooter
+            bHdrSaved = True
             .ActiveDocument.Sections.Item(1).PageSetup.DifferentFirstPageHeaderFooter = True
             ' Only the active pane is switched below, so any second pane is closed first.
             If .ActiveWindow.View.SplitSpecial <> Word.WdSpecialPane.wdPaneNone Then
@@ -235,6 +239,17 @@ err_SaveData:
 
 err_DelMarks:
         RegError("FLAss", "Module: modulFLAss; Sub: DelMarks")
+        On Error GoTo -1
+        On Error Resume Next
+        With gobjWord
+            If bHdrSaved Then .ActiveDocument.Sections.Item(1).PageSetup.DifferentFirstPageHeaderFooter = bHdrDiffFirst
+            .ScreenUpdating = True
+            If intViewType <> 0 Then
+                .ActiveWindow.ActivePane.View.SeekView _
+                    = Word.WdSeekView.wdSeekMainDocument
+                .ActiveWindow.View.Type = intViewType
+            End If
+        End With
     End Sub
 
 End Module

@@ -133,6 +133,20 @@ Public Class MarkTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub RemoveWithoutDocumentTurnsScreenUpdatingBackOn()
+        TestHost.ResetSettings()
+        Dim host = TestHost.Start()
+        Try
+            host.Application.ActiveDocument.Close()
+            Dim ribbon = host.Addins(0).Ribbon
+            ribbon.Click(ribbon.Find("obdelixRibbonButton_595fb5e544ad4ffe87561b1f6bc9d5a2"))
+            Assert.True(host.Application.ScreenUpdating)
+        Finally
+            TestHost.Shutdown()
+        End Try
+    End Sub
+
     <Theory>
     <InlineData("kein Dokument", "Sie können Falz-/Lochmarken nur einfügen, wenn ein Dokument geöffnet ist!")>
     <InlineData("geschützt", "Der Falz & Lochmarken-Assistent kann nur bei deaktiviertem Formularschutz angezeigt werden.")>
