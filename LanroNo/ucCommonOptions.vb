@@ -318,8 +318,14 @@ Public Class ucCommonOptions
             Exit Sub
         End If
 
-        ' If deletion fails, execution continues and the confirmation sound still plays.
+        ' If deletion fails, the user is told and the confirmation sound is not played.
+        Err.Clear()
         Kill(sFile)
+        If Err.Number <> 0 Then
+            Beep()
+            MsgBox(IIf(CurrLang = lngDeutsch, "LOG-Datei konnte nicht gelöscht werden...", "LOG file could not be deleted..."), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, txtTitel)
+            Exit Sub
+        End If
 
         PlayWave("SystemAsterisk", SND_ASYNC)
 
