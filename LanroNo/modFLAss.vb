@@ -67,7 +67,6 @@ Module modFLAss
         Dim hd As tFLDefs
         On Error GoTo err_LoadData
 
-        Dim strName As String
         Dim strPath As String
         Dim strFileName As String
         Dim intFile As Integer
@@ -139,7 +138,6 @@ err_LoadData:
         Dim hd As tFLDefs
         On Error GoTo err_SaveData
 
-        Dim strName As String
         Dim strPath As String
         Dim strFileName As String
         Dim intFile As Integer

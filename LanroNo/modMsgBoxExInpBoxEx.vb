@@ -106,7 +106,7 @@ Module modMsgBoxExInpBoxEx
     Dim frmDlg As New frmMsgBoxEx
 
     Dim intX As Integer, intY As Integer, intW As Integer, i As Integer
-    Dim intNum_BTNs As Integer, strOBVATOPath As String
+    Dim strOBVATOPath As String
     Dim myButton As ComponentFactory.Krypton.Toolkit.KryptonButton
 
     With frmDlg

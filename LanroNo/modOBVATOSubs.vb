@@ -1158,9 +1158,6 @@ Module modOBVATOSubs
         Err.Clear()
     End Sub
     Public Function IsTime(ByVal Time) As Boolean
-        Dim nTime As Single
-        Dim bTime As Boolean
-
         On Error Resume Next
 
         If IsDate(Time) Then
