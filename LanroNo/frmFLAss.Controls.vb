@@ -346,10 +346,8 @@ Partial Public Class frmFLAss
                     .LockAnchor = -1
                 End With
             End If
-            ' This sound plays only on the success path, because GoTo Klar skips it. A sound that
-            ' cannot play leaves its swallowed error in Err, and that is no failed insert.
+            ' This sound plays only on the success path, because GoTo Klar skips it.
             PlayWave("SystemAsterisk", SND_ASYNC)
-            Err.Clear()
 Klar:
             If Err.Number <> 0 Then
                 WriteLOG("! DoIt: " & Err.Description)

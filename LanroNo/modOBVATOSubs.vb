@@ -546,6 +546,8 @@ Module modOBVATOSubs
         On Error Resume Next
 
         ret = PlaySound(lpszName, 0, dwFlags)
+        ' A sound that cannot play is no error of the caller's, so Err is left clear.
+        Err.Clear()
 
     End Function
     Public Sub NochNicht(Optional ByVal strMsg As String = "")
