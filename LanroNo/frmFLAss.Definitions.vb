@@ -402,8 +402,8 @@ Partial Public Class frmFLAss
             End With
         ElseIf sender Is btnDelDefinition Then
             Res = MsgBoxEx("Definition '" & strDefName & "' wirklich löschen?", {"Löschen", "Abbrechen"}, _
-                 eIcons.vbExclamation, 1, 1, False, txtTitel, "", "Diese Meldung nicht mehr anzeigen")
-            If Res = 2 Then Exit Sub
+                 eIcons.vbExclamation, 1, 2, False, txtTitel, "", "Diese Meldung nicht mehr anzeigen")
+            If Res <> 1 Then Exit Sub
 
             ' Later entries move down one slot to close the gap, then the array shrinks by one.
             For i = intArrPointer To cntFLDefs - 1

@@ -83,7 +83,7 @@ Public Class PresetTests
     Public Sub PresetsAreSelectedCreatedCopiedRenamedSavedAndDeletedInDataFile()
         StartClean()
         Try
-            Dim first As String() = Nothing, last As String() = Nothing, lmOben = "", fmOn = True, prompts As New List(Of String)
+            Dim first As String() = Nothing, kept As String() = Nothing, last As String() = Nothing, lmOben = "", fmOn = True, prompts As New List(Of String)
             WhenLoaded(Sub(f)
                            first = Listed(f)
                            Defs(f).SelectedIndex = 1
@@ -94,6 +94,10 @@ Public Class PresetTests
                            Press(f, 2)
                            Enter("Lochmarke A5 quer") : Press(f, 1)
                            Defs(f).SelectedIndex = 0
+                           ' Escape and the window's close keep the preset, as Abbrechen does.
+                           WhenShown(Of LanroNo.frmMsgBoxEx)(Sub(d) GetType(Form).GetMethod("ProcessDialogKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(d, {Keys.Escape})) : Press(f, 3)
+                           WhenShown(Of LanroNo.frmMsgBoxEx)(Sub(d) d.Close()) : Press(f, 3)
+                           kept = Listed(f)
                            Answer("Löschen", prompts) : Press(f, 3)
                            Enter("Leer") : AddMenu(f, 0)
                            last = Listed(f)
@@ -105,6 +109,7 @@ Public Class PresetTests
             Assert.Equal(Defaults, first)
             Assert.Equal("14.85", lmOben)
             Assert.False(fmOn)
+            Assert.Equal({Defaults(0), Defaults(1), "Lochmarke A5 quer"}, kept)
             Assert.Equal({"Definition 'Falzmarke A4/C6-Umschlag' wirklich löschen?", "Einstellungen 'Leer' wurden geändert - Änderungen speichern?"}, prompts)
             Assert.Equal({"Lochmarke A4/Hochformat", "Lochmarke A5 quer", "Leer"}, last)
             ' Copy, rename, save and delete rewrite the file; the new, empty preset is written by the close prompt's Speichern.
