@@ -208,8 +208,8 @@ Module modOBVATOSubs
     Private Const SC_CLOSE As Integer = &HF060&
     Private Const MF_GRAYED As Integer = &H1&
 
-    Private Declare Function GetSystemMenu Lib "user32" (ByVal hwnd As Long, ByVal bRevert As Long) As Long
-    Private Declare Function EnableMenuItem Lib "user32" (ByVal hMenu As Long, ByVal wIDEnableItem As Long, ByVal wEnable As Long) As Long
+    Private Declare Function GetSystemMenu Lib "user32" (ByVal hwnd As IntPtr, ByVal bRevert As Integer) As IntPtr
+    Private Declare Function EnableMenuItem Lib "user32" (ByVal hMenu As IntPtr, ByVal wIDEnableItem As Integer, ByVal wEnable As Integer) As Integer
     Public Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As Long) As Long
     Public Declare Function SetParent Lib "user32" (ByVal hWndChild As IntPtr, ByVal hWndNewParent As IntPtr) As Integer
     Public Declare Function ShowWindow Lib "user32" (ByVal hwnd As IntPtr, ByVal nCmdShow As Long) As Integer
@@ -397,7 +397,7 @@ Module modOBVATOSubs
             lStart = Len(str) \ 2 - 2
             lEnd = Len(str) \ 2 - 2
             Dim tmpstr As String = str
-            Do While (GetTextWidth(tmpstr, ctrl) + wCut) > (ctrl.Width - 25)
+            Do While (GetTextWidth(tmpstr, ctrl) + wCut) > (ctrl.Width - 25) And lStart > 0
                 lStart = lStart - 1
                 lEnd = lEnd - 1
                 tmpstr = Left$(tmpstr, lStart) & cut & Right$(tmpstr, lEnd)
@@ -1001,8 +1001,8 @@ Module modOBVATOSubs
                 ret = ctrl
                 Exit For
             End If
-            Dim retBool As Boolean
-            retBool = FindControl(ctrl, aName)
+            ret = FindControl(ctrl, aName)
+            If ret IsNot Nothing Then Exit For
         Next
         Return ret
     End Function
@@ -1082,7 +1082,7 @@ Module modOBVATOSubs
     End Function
     Public Function VarPtr(ByVal o As Object) As IntPtr
         Dim gch As GCHandle = GCHandle.Alloc(o, GCHandleType.Pinned)
-        Dim PointerObject = New IntPtr(gch.AddrOfPinnedObject().ToInt32)
+        Dim PointerObject = gch.AddrOfPinnedObject()
         gch.Free()
         Return PointerObject
     End Function
@@ -1239,20 +1239,22 @@ Module modOBVATOSubs
     End Structure
 
     Public Declare Function SetCursorPos Lib "user32" (ByVal X As Integer, ByVal Y As Integer) As Integer
-    Public Declare Function GetCursorPos Lib "user32" (ByVal lpPoint As POINTAPI) As Integer
+    Public Declare Function GetCursorPos Lib "user32" (ByRef lpPoint As POINTAPI) As Integer
 
-    Public Delegate Sub dSchedMouseclickTimerProc()
+    Public Delegate Sub dSchedMouseclickTimerProc(ByVal hWnd As IntPtr, ByVal uMsg As Integer, ByVal idEvent As IntPtr, ByVal dwTime As Integer)
+    ' Native code calls the timer procedure after SetTimer has returned, so a field keeps the delegate from being collected.
+    Private SchedMouseclickTimer As New dSchedMouseclickTimerProc(AddressOf SchedMouseclickTimerProc)
     Declare Function SetTimer Lib "user32" (ByVal hWnd As IntPtr, ByVal nIDEvent As Integer, ByVal uElapse As Integer, ByVal lpTimer As dSchedMouseclickTimerProc) As Integer
     Declare Function KillTimer Lib "user32" (ByVal hWnd As IntPtr, ByVal nIDEvent As Integer) As Integer
 
-    Public Sub SchedMouseclickTimerProc()
+    Public Sub SchedMouseclickTimerProc(ByVal hWnd As IntPtr, ByVal uMsg As Integer, ByVal idEvent As IntPtr, ByVal dwTime As Integer)
         KillTimer(hWndTimer, idTimer)
         RightClick()
     End Sub
 
     Public Sub SchedMouseClick(ByVal hWnd As IntPtr)
         hWndTimer = hWnd
-        SetTimer(hWndTimer, idTimer, 20, AddressOf SchedMouseclickTimerProc)
+        SetTimer(hWndTimer, idTimer, 20, SchedMouseclickTimer)
     End Sub
 
     Public Const MOUSEEVENTF_LEFTDOWN As Integer = &H2               ' left button down
