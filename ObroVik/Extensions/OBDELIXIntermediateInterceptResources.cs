@@ -84,10 +84,10 @@ namespace ObroVik.Extensions
 				dc				=	WindowsAPI.CreateCompatibleDC(SourceDC);
 			
 				bitmap			=	WindowsAPI.CreateCompatibleBitmap(SourceDC, width, height);
-				WindowsAPI.ReleaseDC(Handle, SourceDC);
 			
 				WindowsAPI.SelectObject(dc, bitmap);
 			}
+			WindowsAPI.ReleaseDC(Handle, SourceDC);
 			
 			return dc;
 		}
